@@ -1,5 +1,4 @@
 Imports System.Text
-Imports SMDatabase
 
 Partial Public Class FrmChangePrice
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,4 @@
 Imports System.Data.OleDb
-Imports ChangePrice.clsKeyEvent
-Imports SyohinSearch.frmDataSearchXGA
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class FrmChangePrice
@@ -89,8 +87,6 @@ Partial Public Class FrmChangePrice
 
     Private pblnBackupFLG As Boolean = False
 
-
-    Const PWD_ADD As String = "0123"
 
     Const ERR_USER_MSG As String = "ログインユーザーが入力されていません。"
 

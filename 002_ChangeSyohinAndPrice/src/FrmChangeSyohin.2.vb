@@ -2,8 +2,6 @@ Imports Microsoft.VisualBasic
 Imports System
 Imports System.Windows.Forms
 Imports VB = Microsoft.VisualBasic
-Imports mod_Master_cmn
-Imports mod_ISystemHelper_Base
 Partial Public Class FrmChangeSyohin
     Inherits System.Windows.Forms.Form
 
@@ -30,7 +28,7 @@ Partial Public Class FrmChangeSyohin
         PS_SetWeekName()
         PS_Init(True)
         GF_GetFromToYMD(p_intStartYMD, p_intEndYMD, 1)
-        GF_Get_MstInfoWithCD(enuMstName.psncd, cboEmployee, 1, True, 0)
+        GF_Get_MstInfoWithCD(enuMstName.MST_EMPLOYEE, cboEmployee, 1, True, 0)
         Call Mtxt_ChangeYMD.Focus()
     End Sub
     Private Sub FrmChangeSyohin_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

@@ -59,9 +59,9 @@ Partial Public Class FrmChangeSyohin
         Dim DBAccess2 As New clsDB
         Dim DRead As System.Data.Odbc.OdbcDataReader = Nothing
 
-        If g_strDataSource = "RENVAREL For Access" Then
+        If g_strDataSource = "DMC For Access" Then
             strSQL = "SELECT Top 3  NohinID, Ymd FROM TblNohin "
-        ElseIf g_strDataSource = "RENVAREL For SQLServer" Then
+        ElseIf g_strDataSource = "DMC For SQLServer" Then
             strSQL = "SELECT Top(3) NohinID, Ymd FROM TblNohin "
         End If
         strSQL = strSQL & " WHERE HanbaitenID = " & gintHanbaitenId

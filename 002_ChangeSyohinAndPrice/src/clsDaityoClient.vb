@@ -935,7 +935,7 @@ Public Class clsDaityoClient
 
         ' 清掃会社の汎用データビューの変更に伴って
         ' SQL文を変更する
-        If g_strDataSource = "RENVAREL For Access" Then
+        If g_strDataSource = "DMC For Access" Then
             ' Access用
             sSql = "SELECT TblClient.ClientID, TblClient.ClientCD, TblClient.ClientName, TblClient.ClientKanaName,"
             sSql = sSql & " TblClient.Tel1, TblClient.Tel2, TblClient.Yubin, TblClient.Address1, TblClient.Address2,"

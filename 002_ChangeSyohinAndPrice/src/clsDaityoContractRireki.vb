@@ -41,6 +41,7 @@ Public Class clsDaityoContractRireki
     Private Const LOGDATA_DELDATA As Integer = 2
     Private Const LOGDATA_NOTDATA As Integer = 3
     Private Const LOGDATA_CHGDATA As Integer = 4
+    Private Const CON_DAITYOU_ROCKZERO As Integer = 0
 
     ''' <summary>
     ''' One collected row, used alike for the before state, the after state and spot orders.
@@ -688,7 +689,7 @@ Public Class clsDaityoContractRireki
             End If
 
 
-            .intSyohinID = clsContract.Item(intContractInx)
+            .intSyohinID = clsContract.SyohinID(intContractInx)
             .intRecordID = clsContract.SyohinRecordID(intContractInx)
             .intClientID = clsContract.ClientID
             .intContractID = clsContract.ContractID(intContractInx)                                 '契約ID
@@ -769,7 +770,7 @@ Public Class clsDaityoContractRireki
             End If
 
 
-            .intSyohinID = clsContract.Item(intContractInx)
+            .intSyohinID = clsContract.SyohinID(intContractInx)
             .intRecordID = clsContract.SyohinRecordID(intContractInx)
             .intEmpID = clsContract.EmployeeID
             .intClientID = clsContract.ClientID
@@ -829,7 +830,7 @@ Public Class clsDaityoContractRireki
             .intItemCnt = clsContract.ItemCnt(intContractInx)               '個数
             .intRecordID = clsContract.SyohinRecordID(intContractInx)
             .decPrice = clsContract.Price(intContractInx)                   '単価
-            .intSyohinID = clsContract.Item(intContractInx)                 '商品ID
+            .intSyohinID = clsContract.SyohinID(intContractInx)                 '商品ID
             .intSyohinEdaID = clsContract.SyohinEdaID(intContractInx)       '枝ID
             .intRenkeiID = clsContract.RenkeiID(intContractInx)             '連携ID
 
@@ -3747,7 +3748,7 @@ Public Class clsDaityoContractRireki
     ''' rows (LOGDATA_UPDATE or LOGDATA_DELDATA) set it regardless of the day or intRirekiID. Other
     ''' rows count from intRirekiID upward, and only when their previous end day is set.
     ''' </summary>
-    Public Function GF_GetRirekiStartDay(ByVal intSelectDay As Integer, ByRef intRirekiID As Integer) As Integer
+    Public Function GF_GetRirekiStartDay(ByVal intSelectDay As Integer, Optional ByRef intRirekiID As Integer = 0) As Integer
 
         Dim intInx As Integer
         Dim intStartDay As Integer

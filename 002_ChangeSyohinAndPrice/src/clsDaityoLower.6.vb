@@ -654,7 +654,7 @@ Partial Public Class clsDaityoLower
 
         ' Week of month is ((day - 1) \ 7) + 1. Days 1 to 7 give week 1, days 8 to 14 give week 2,
         ' and days 29 to 31 give week 5.
-        intNowDay = Day(dteNowDate)
+        intNowDay = DateAndTime.Day(dteNowDate)
         intNowDay -= 1
 
         intDiffWeek = (intNowDay \ 7) + 1

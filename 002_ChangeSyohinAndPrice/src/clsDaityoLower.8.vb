@@ -3,12 +3,6 @@ Option Explicit On
 
 Partial Public Class clsDaityoLower
 
-    Public Property SyohinName As String
-
-    Public Property SyohinID As Integer
-
-    Public Property SyohinRecordID As Integer
-
     ''' <summary>
     ''' Fills one contract's daily rows for the closing period given by clsSime. Each row gets a
     ''' count, a planned count, prices and a flag in intDoubleDeliveryFLG: 2 marks a row that

@@ -655,7 +655,7 @@ Partial Public Class clsDaityoLower
         Dim intMainbi As Integer
         Dim intShuAns As Integer
 
-        intMainbi = Day(dteNowDate)
+        intMainbi = DateAndTime.Day(dteNowDate)
         intMainbi = intMainbi - 1
         ' Days 1–7 are week 1, 8–14 week 2 and 29–31 week 5. The week number is then looked for as
         ' a single digit in PatternData, so "13" selects the 1st and 3rd weeks.

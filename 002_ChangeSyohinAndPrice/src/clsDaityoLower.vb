@@ -12,6 +12,33 @@ Partial Public Class clsDaityoLower
     '契約0情報取得時のデータ0建用契約ID
     Private Const DUMMY_CONTRACT_ID As Integer = -99
 
+    '休日配達区分(HolidayDeliveryTypeID)
+    Private Enum enuHolidayType As Integer
+        Before = clsDaityoContract.enuHolidayDelivery.Front     '前日に配達する
+        After = clsDaityoContract.enuHolidayDelivery.Rear       '翌日に配達する
+    End Enum
+
+    '配達パターン(DeliveryTypeID)
+    Private Enum enuKadouType As Integer
+        Gentei = 0                                              'パターンなし
+        tob_EveryWeek = enuDeliveryType.EVERY_WEEK
+        tob_AnotherWeek = enuDeliveryType.EVERY_TWO_WEEKS
+        tob_ReservedWeek = enuDeliveryType.WEEK_SELECT
+        tob_FourthWeek = enuDeliveryType.TWO_WEEK_LATER
+        tob_BeforeLastWeek = enuDeliveryType.THREE_WEEK_LATER
+        tob_ThirdWeekFromEnd = enuDeliveryType.FOUR_WEEK_LATER
+    End Enum
+
+    '納品の集合区分(DoubleDeliveryFLG)
+    Private Enum enuDoubleDelivery As Integer
+        GatherNone = 0                                          '集合なし
+        GatherAdd = 2                                           '休日分を加算
+        GatherBefore = 3                                        '繰り越し・履歴と異なる個数
+    End Enum
+    Private Enum enuDoubleDeliveryFLGType As Integer
+        [Double] = 1                                            '二重納品
+    End Enum
+
 #End Region
 
 #Region " 変数 "

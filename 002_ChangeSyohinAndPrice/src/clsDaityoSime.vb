@@ -3,9 +3,6 @@ Option Explicit On
 
 Imports System.Data.Odbc
 Imports System.Data
-Imports SVCommon
-Imports SVNenreiinsatsu
-Imports SVGengaku
 Imports ObbeMex '20160329 add
 
 ''' <summary>
@@ -773,7 +770,7 @@ Public Class clsDaityoSime
 		Dim strRtn As String
 
 		If intSime < 30 Then
-			If Day(dteCheckYMD) <= intSime Then
+			If DateAndTime.Day(dteCheckYMD) <= intSime Then
 				strRtn = Format(dteCheckYMD, "yyyy/MM")
 			Else
 				strRtn = Format(DateAdd(DateInterval.Month, 1, dteCheckYMD), "yyyy/MM")

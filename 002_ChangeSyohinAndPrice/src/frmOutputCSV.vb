@@ -85,7 +85,7 @@ Public Class frmOutputCSV
         Text = Text & " [ " & gstrShopName & " ] "      'ヘッダーバーへの表示
         ' When g_strDataSource names the Access source, F8 is hidden here and also ignored in the
         ' key handler and btn_F8_Click, because the key still reaches the form.
-        If g_strDataSource = "RENVAREL For Access" Then          'ACCESS時はF8非表示
+        If g_strDataSource = "DMC For Access" Then          'ACCESS時はF8非表示
             lbl_F8.Visible = False
             btn_F8.Visible = False
         End If
@@ -123,7 +123,7 @@ Public Class frmOutputCSV
         rdo_NotChangeClient.Text = BTN_NO_UP_CLIENT
 
         ' PS_JokenSet later reads Shop_ID from the item chosen in this list.
-        GF_Get_MstInfoWithCD(enuMstName.ShopName, cbo_ShopName, 1, False, 0)
+        GF_Get_MstInfoWithCD(enuMstName.MST_SHOP, cbo_ShopName, 1, False, 0)
         ''新しく設定した条件を表示する。
         PS_Init()
 
@@ -199,7 +199,7 @@ Public Class frmOutputCSV
                 ' Focusing the button first makes the field being edited fire Leave and
                 ' Validating, so its value is handled before the form closes.
                 btn_F8.Focus()
-                If g_strDataSource = "RENVAREL For Access" Then  'ACCESS時はF8無効とする
+                If g_strDataSource = "DMC For Access" Then  'ACCESS時はF8無効とする
                     ' F8 is ignored for the Access source, matching the hidden button.
                     Exit Sub
                 End If
@@ -232,7 +232,7 @@ Public Class frmOutputCSV
     '　戻値：なし
     '------------------------------------------------------------------------------
     Private Sub btn_F8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_F8.Click
-        If g_strDataSource = "RENVAREL For Access" Then  'ACCESS時はF8無効とする
+        If g_strDataSource = "DMC For Access" Then  'ACCESS時はF8無効とする
             Exit Sub
         End If
         Me.Close()

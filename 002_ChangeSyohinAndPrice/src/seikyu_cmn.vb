@@ -228,7 +228,7 @@ Public Class seikyu_cmn
 
                 ' Method "2" takes its date from the calendar; if that lookup fails,
                 ' intFurikaeDate keeps the value the caller passed in.
-                blnRetMsg = clsKozaInfo.GetGalvabexKozaFurikaeDate(sttValue.intGalvabexSeikyuKbn, _
+                blnRetMsg = clsKozaInfo.GetMeijiKozaFurikaeDate(sttValue.intGalvabexSeikyuKbn, _
                                                                 strSeikyuYM, _
                                                                 intGalvabexFurikaeDate, _
                                                                 sttValue.intShopID)
