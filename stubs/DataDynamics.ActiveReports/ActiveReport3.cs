@@ -10,6 +10,7 @@ using System.Text;
 
 namespace DataDynamics.ActiveReports
 {
+    [Designer(typeof(Design.ReportDesigner), typeof(System.ComponentModel.Design.IRootDesigner))]
     public class ActiveReport3 : Component
     {
         public class FetchEventArgs : EventArgs { public bool EOF; }

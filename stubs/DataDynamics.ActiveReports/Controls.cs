@@ -32,6 +32,6 @@ namespace DataDynamics.ActiveReports
         public float X2 { get; set; }
         public float Y2 { get; set; }
     }
-    public class Picture : ARControl { }
+    public class Picture : ARControl { public Image Image { get; set; } }
     public class Shape : ARControl { }
 }
