@@ -13,10 +13,11 @@ namespace DataDynamics.ActiveReports.Converter
 	using EnvDTE;
 	using Dlg = DataDynamics.ActiveReports.Dialogs;
 	using DataDynamics.ActiveReports.Design;
+	using Globals = DataDynamics.ActiveReports.Package.Globals;
 
 	public class ARReportConverter : IDisposable
 	{
-		private EnvDTE._DTE dte;
+		private EnvDTE.DTE dte;
 		private IUIService uiService;
 		private ServiceContainer svc;
 		private Dlg.RpxForm rpxForm;

@@ -16,6 +16,7 @@ using Microsoft.Win32;
 using DataDynamics.ActiveReports.Package.Dialogs;
 using DataDynamics.ActiveReports.Package;
 using VSLangProj;
+using CodeNamespace = System.CodeDom.CodeNamespace;
 
 namespace DataDynamics.ActiveReports.Converter
 {

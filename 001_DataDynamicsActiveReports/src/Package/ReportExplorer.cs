@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using Microsoft.VisualStudio.OLE.Interop;
 using Microsoft.VisualStudio.Shell.Interop;
 using Microsoft.VisualStudio.VSIP;
+using Microsoft.VisualStudio;
 
 namespace DataDynamics.ActiveReports.Package
 {
