@@ -57,7 +57,7 @@ namespace TsqlGateway
             foreach (List<Tok> st in statements)
             {
                 var s = st.Where(t => !t.Trivia).ToList();
-                string text;
+                string before = Join(st), text;
                 if (s.Count >= 2 && s[0].Is("BACKUP") && s[1].Is("DATABASE"))
                 {
                     // BACKUP DATABASE [x] TO DISK = N'...' (Mod_Common.vb ~3186): done for real by pg_dump.
@@ -70,7 +70,7 @@ namespace TsqlGateway
                 {
                     text = RewriteStatement(st);
                 }
-                if (text != Join(st)) changed = true;
+                if (text != before) changed = true;
                 outSql.Append(text);
             }
             if (backups > 0 && backups == statements.Count(st => st.Any(t => !t.Trivia && !t.IsP(";"))))
@@ -186,7 +186,7 @@ namespace TsqlGateway
 
         private static readonly HashSet<string> TypeWords = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         { "int", "integer", "bigint", "smallint", "tinyint", "char", "varchar", "nvarchar", "nchar", "datetime",
-          "smalldatetime", "date", "decimal", "numeric", "float", "real", "money", "text", "ntext", "bit" };
+          "smalldatetime", "timestamp", "date", "decimal", "numeric", "float", "real", "money", "text", "ntext", "bit" };
 
         /// <summary>The expression-level rules, applied to one statement's tokens in place.</summary>
         internal static void ApplyCommon(List<Tok> l)
