@@ -1,6 +1,3 @@
-Imports CmnModule
-Imports CmnModule_MSG
-
 Partial Public Class frmDataSearch
     Inherits System.Windows.Forms.Form
 

@@ -849,4 +849,56 @@ Partial Class frmDataSearchXGA
         Me.ResumeLayout(False)
 
     End Sub
+    'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Windows フォーム デザイナーで必要です。
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents chkCtrl As ObbeMex.SVCheckBox
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Protected WithEvents btnESC As ObbeMex.QuavoLix
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Protected WithEvents btnF11 As ObbeMex.QuavoLix
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Protected WithEvents btnF10 As ObbeMex.QuavoLix
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Protected WithEvents btnF8 As ObbeMex.QuavoLix
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Protected WithEvents btnF7 As ObbeMex.QuavoLix
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Protected WithEvents btnF6 As ObbeMex.QuavoLix
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Protected WithEvents btnF5 As ObbeMex.QuavoLix
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cboBankName As ObbeMex.SVCombo
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents pnl_ShopSelect As ObbeMex.SVPanel
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents pnlAll As ObbeMex.SVPanel
+    Friend WithEvents pnlHaitatu As ObbeMex.SVPanel
+    Friend WithEvents lblStaff As System.Windows.Forms.Label
+    Friend WithEvents lblYobi As System.Windows.Forms.Label
+    Friend WithEvents lblSearchCourse As System.Windows.Forms.Label
+    Friend WithEvents lblEdaNo As System.Windows.Forms.Label
+    Friend WithEvents lblClientSearch As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblNote As System.Windows.Forms.Label
+    Friend WithEvents tabSearch As ObbeMex.SVTabControl
 End Class
