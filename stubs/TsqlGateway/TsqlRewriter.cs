@@ -36,6 +36,17 @@ namespace TsqlGateway
         /// <summary>Rewrites one Query/Parse text. backup(database, path) does BACKUP DATABASE.</summary>
         public static RewriteResult Rewrite(string sql, Func<string, string, string> backup)
         {
+            try { return RewriteRules(sql, backup); }
+            catch (Exception ex) when (!(ex is OutOfMemoryException))
+            {
+                // A form no rule understands goes on as sent; PostgreSQL reports what it cannot parse.
+                Program.Log("  rewrite failed ({0}): passed on unchanged", ex.Message);
+                return new RewriteResult { Sql = sql };
+            }
+        }
+
+        private static RewriteResult RewriteRules(string sql, Func<string, string, string> backup)
+        {
             var result = new RewriteResult { Sql = sql };
             List<Tok> toks;
             try { toks = Tokenize(sql); } catch (FormatException) { return result; }
