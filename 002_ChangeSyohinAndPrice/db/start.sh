@@ -7,6 +7,7 @@
 #                 ODBC の DSN (odbc.ini) はゲートウェイを指す。
 #   使い方     ： start.sh           クラスタ作成(初回のみ)・起動・ゲートウェイ起動
 #                 start.sh --reset   データベースを作り直し schema.sql, data.sql を読み込む
+#                                    (読み込んだ後で schema.sql / data.sql が変わっていても作り直す)
 #                 start.sh stop      ゲートウェイと PostgreSQL を停止
 #***************************************************************************
 set -euo pipefail
@@ -81,8 +82,10 @@ GRANT dmc TO $SAMPLE_LOGIN;
 ALTER ROLE $SAMPLE_LOGIN SET role = 'dmc';
 EOF
 
+# 読み込み済みの schema.sql / data.sql と違えば (別のクローン・更新後) 作り直す
+SQL_SUM=$({ cat "$DB_DIR"/schema.sql "$DB_DIR"/data.sql 2>/dev/null || true; } | sha256sum | cut -c1-64)
 DB_EXISTS=$(psql_su -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'dmc'")
-if [ "$RESET" = 1 ] || [ -z "$DB_EXISTS" ]; then
+if [ "$RESET" = 1 ] || [ -z "$DB_EXISTS" ] || [ "$(cat "$RUN_DIR/loaded.sum" 2>/dev/null)" != "$SQL_SUM" ]; then
     psql_su -d postgres -c "DROP DATABASE IF EXISTS dmc WITH (FORCE)" -c "CREATE DATABASE dmc OWNER dmc TEMPLATE template0 ENCODING 'UTF8'"
     for f in schema.sql data.sql; do
         if [ -f "$DB_DIR/$f" ]; then
@@ -91,6 +94,7 @@ if [ "$RESET" = 1 ] || [ -z "$DB_EXISTS" ]; then
             echo "start.sh: $DB_DIR/$f がありません (読み込みを省略)" >&2
         fi
     done
+    echo "$SQL_SUM" >"$RUN_DIR/loaded.sum"
 fi
 
 #-- ゲートウェイのビルド (必要なときだけ) と起動
