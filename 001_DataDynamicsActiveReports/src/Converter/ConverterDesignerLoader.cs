@@ -117,7 +117,7 @@ namespace DataDynamics.ActiveReports.Converter
 			Type type = typeof(ActiveReport3).Assembly.GetType("DataDynamics.ActiveReports." + typeName);
 			if (type == null || !baseType.IsAssignableFrom(type) || type.IsAbstract)
 			{
-				Error(element, string.Format("'{0}' is not a {1} type.", typeName, baseType.Name));
+				Error(element, string.Format("'{0}' names no {1} type.", typeName, baseType.Name));
 				return null;
 			}
 			if (!Regex.IsMatch(name, @"^[A-Za-z_]\w*$") || host.Container.Components[name] != null)
@@ -271,7 +271,7 @@ namespace DataDynamics.ActiveReports.Converter
 			if (value is Font)
 			{
 				Font font = (Font)value;
-				return new CodeObjectCreateExpression(typeof(Font), new CodePrimitiveExpression(font.Name), new CodePrimitiveExpression(font.Size),
+				return new CodeObjectCreateExpression(typeof(Font), new CodePrimitiveExpression(font.OriginalFontName ?? font.Name), new CodePrimitiveExpression(font.Size),
 					ValueExpression(font.Style), ValueExpression(font.Unit), new CodePrimitiveExpression(font.GdiCharSet));
 			}
 			if (value is Color)
@@ -287,13 +287,20 @@ namespace DataDynamics.ActiveReports.Converter
 		public MemoryStream GenerateResources()
 		{
 			MemoryStream stream = new MemoryStream();
-			ResXResourceWriter writer = new ResXResourceWriter(stream);
+			ArrayList resources = new ArrayList();
 			foreach (IComponent component in components)
 				foreach (DictionaryEntry entry in (ArrayList)assignments[component])
 					if (IsResource(entry.Value))
-						writer.AddResource(Name(component) + "." + ((PropertyDescriptor)entry.Key).Name, entry.Value);
-			writer.Generate();
-			writer.Close();
+						resources.Add(new DictionaryEntry(Name(component) + "." + ((PropertyDescriptor)entry.Key).Name, entry.Value));
+			// A layout without resources gives an empty stream, and so no .resx file.
+			if (resources.Count > 0)
+			{
+				ResXResourceWriter writer = new ResXResourceWriter(stream);
+				foreach (DictionaryEntry resource in resources)
+					writer.AddResource((string)resource.Key, resource.Value);
+				writer.Generate();
+				writer.Close();
+			}
 			byte[] bytes = stream.ToArray();
 			// The caller reads the whole buffer back, so it is handed over exactly as long as the text.
 			return new MemoryStream(bytes, 0, bytes.Length, false, true);
