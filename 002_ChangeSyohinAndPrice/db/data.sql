@@ -65,8 +65,6 @@ INSERT INTO MstCourse (HanbaitenID, Course_ID, Course_ShopID, Course_CD, Course_
  (1, 1, 1, '0001', 'Aコース', 'A', '月～土', 0, 1, 20260401, 1, 1, 1, 1, 1, 1, 0, '2026-04-01 09:00:00'),
  (1, 2, 1, '0002', 'Bコース', 'B', '月～土', 0, 1, 20260401, 1, 1, 1, 1, 1, 1, 0, '2026-04-01 09:00:00');
 
-INSERT INTO MstCourseTantoRecord (HanbaitenID, ShopID, TantoRecordID, Course_ID, Emp_ID, StartDate, EndDate) VALUES
- (1, 1, 1, 1, 1, 20260401, 99999999), (1, 1, 2, 2, 1, 20260401, 99999999);
 
 INSERT INTO MstSupplier (HanbaitenID, ShopID, Sup_ID, Sup_CD, Sup_Name) VALUES (1, 1, 1, '0001', 'サンプル乳業');
 INSERT INTO MstSyohinBunrui (HanbaitenID, ShopID, SyoB_ID, SyoB_CD, SyoB_Name) VALUES

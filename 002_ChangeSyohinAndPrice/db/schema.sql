@@ -27,15 +27,15 @@ CREATE FUNCTION isnull(anycompatible, anycompatible) RETURNS anycompatible
 CREATE FUNCTION iif(boolean, anycompatible, anycompatible) RETURNS anycompatible
     LANGUAGE sql IMMUTABLE AS $$ SELECT CASE WHEN $1 THEN $2 ELSE $3 END $$;
 
--- CStr / CInt / CLng : Access の型変換 (Mod_Common.vb GF_TypeChangeSQL)
+-- CStr / CInt / CLng : Access の型変換 (Mod_Common.vb GF_TypeChangeSQL)。CInt / CLng は .5 を偶数へ丸める
+CREATE FUNCTION access_round(numeric) RETURNS integer LANGUAGE sql IMMUTABLE
+    AS $$ SELECT (CASE WHEN abs($1 - trunc($1)) = 0.5 THEN 2 * round($1 / 2) ELSE round($1) END)::integer $$;
 CREATE FUNCTION cstr(anyelement) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1::text $$;
-CREATE FUNCTION cint(anyelement) RETURNS integer LANGUAGE sql IMMUTABLE
-    AS $$ SELECT round(trim($1::text)::numeric)::integer $$;
-CREATE FUNCTION clng(anyelement) RETURNS integer LANGUAGE sql IMMUTABLE
-    AS $$ SELECT round(trim($1::text)::numeric)::integer $$;
 CREATE FUNCTION cstr(text) RETURNS text LANGUAGE sql IMMUTABLE AS $$ SELECT $1 $$;
-CREATE FUNCTION cint(text) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT round(trim($1)::numeric)::integer $$;
-CREATE FUNCTION clng(text) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT round(trim($1)::numeric)::integer $$;
+CREATE FUNCTION cint(anyelement) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT access_round(trim($1::text)::numeric) $$;
+CREATE FUNCTION cint(text) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT access_round(trim($1)::numeric) $$;
+CREATE FUNCTION clng(anyelement) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT access_round(trim($1::text)::numeric) $$;
+CREATE FUNCTION clng(text) RETURNS integer LANGUAGE sql IMMUTABLE AS $$ SELECT access_round(trim($1)::numeric) $$;
 
 -- Mid$ / UCase$ / LCase$ / Trim : Access の文字列関数 (GF_Change_SQL_SUBSTRING_Or_MID ほか)
 CREATE FUNCTION mid$(text, integer, integer DEFAULT NULL) RETURNS text LANGUAGE sql IMMUTABLE
@@ -148,9 +148,11 @@ CREATE TABLE MstTaxRate (
     TaxRate_StartYMD integer NOT NULL, TaxRate integer, TaxRateKbn integer, DEL_FLG integer DEFAULT 0,
     PRIMARY KEY (HanbaitenID, ShopID, TaxRate_StartYMD, TaxRateKbn));
 
+-- 休日 (Mod_Common.vb GS_GetHolidayYear / GS_GetHoliday): 月・日、または月・第何週・曜日
 CREATE TABLE MstHoliday (
-    HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, HolidayYMD integer, HolidayName varchar(50),
-    HolidayKBN integer, DEL_FLG integer DEFAULT 0);
+    HanbaitenID integer NOT NULL, Shop_ID integer DEFAULT 1, HolidayName varchar(50),
+    ShopHolidayKBN integer DEFAULT 0, Month integer, Week integer DEFAULT 0, DayOfTheWeek integer DEFAULT 0,
+    Day integer DEFAULT 0, DEL_FLG integer DEFAULT 0);
 
 CREATE TABLE MstAuthority (
     HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, AuthorityID integer NOT NULL,
@@ -184,11 +186,6 @@ CREATE TABLE MstCourse (
     DEL_FLG integer DEFAULT 0,
     PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0),
     PRIMARY KEY (HanbaitenID, Course_ShopID, Course_ID));
-
-CREATE TABLE MstCourseTantoRecord (
-    HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, TantoRecordID integer, Course_ID integer,
-    Emp_ID integer, StartDate integer, EndDate integer, DEL_FLG integer DEFAULT 0,
-    PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0));
 
 CREATE TABLE MstCollectingCourse (
     HanbaitenID integer NOT NULL, Collect_ID integer NOT NULL, Collect_ShopID integer DEFAULT 1,
@@ -266,12 +263,6 @@ CREATE TABLE MstPointNormal (
 CREATE TABLE MstPointCollectKind (
     HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, CK_ID integer, StartYM integer, AddPoint integer);
 
-CREATE TABLE MstDeliveryPatternSyohin (
-    HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, DeliveryPatternID integer, StartYMD integer,
-    Syo_ID integer, DeliUnitPrice integer);
-CREATE TABLE TblEmpDeliUnitPricePatternRecord (
-    HanbaitenID integer NOT NULL, ShopID integer DEFAULT 1, Emp_ID integer, DeliveryPatternID integer,
-    StartYMD integer);
 
 --===========================================================================
 -- 顧客
@@ -388,9 +379,6 @@ CREATE TABLE TblRockInfo (
     PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), AuthorityID integer DEFAULT 0,
     UpdateJudge integer DEFAULT 0);
 
-CREATE TABLE TblLoginInfo (
-    HanbaitenID integer NOT NULL, ShopID integer, EmpID integer, AuthorityID integer,
-    PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0));
 
 --===========================================================================
 -- 締め・請求・入金
