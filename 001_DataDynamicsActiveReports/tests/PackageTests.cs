@@ -150,6 +150,7 @@ public class PackageTests
         Assert.Contains("Namespace VbReports", vb);
         Assert.Contains("#Region \"ActiveReports Designer generated code\"\n        Private Detail As DataDynamics.ActiveReports.Detail", vb);
         Assert.False(File.Exists(Vb("rptShops.resx")));
+        Assert.StartsWith("Imports System\n", Text(Vb("rptShops.vb.old")));
     }
 
     [Fact]

@@ -498,11 +498,9 @@ namespace DataDynamics.ActiveReports.Converter
 			code = code.Replace("[!output SAFE_NAMESPACE_NAME]", nameSpace);
 			code = code.Replace("[!output SAFE_CLASS_NAME]", fileName);
 			FileStream fs = new FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None);
-			// BinaryWriter.Write(string) writes a length prefix before the text, so the file
-			// begins with those prefix bytes.
 			BinaryWriter writer = new BinaryWriter(fs, encoding );
 
-			writer.Write(code);
+			writer.Write(code.ToCharArray());
 			writer.Close();
 			fs.Close();
 

@@ -451,7 +451,7 @@ namespace DataDynamics.ActiveReports.Converter
 			FileStream fs = new FileStream(outFile, FileMode.Create, FileAccess.Write, FileShare.None);
 			BinaryWriter writer = new BinaryWriter(fs, encoding );
 
-			writer.Write(code);
+			writer.Write(code.ToCharArray());
 			fs.Close();
 			return outFile;
 		}
