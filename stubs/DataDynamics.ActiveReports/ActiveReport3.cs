@@ -52,20 +52,18 @@ namespace DataDynamics.ActiveReports
             var groupHeader = Sections.OfType<GroupHeader>().FirstOrDefault();
             var groupFooter = Sections.OfType<GroupFooter>().FirstOrDefault();
             var header = PageHeader; var footer = PageFooter;
-            var lines = new List<string>();            // body lines of the page being filled
+            var lines = new List<Row>();               // body lines of the page being filled
             Func<int> room = () => Math.Max(1, LinesPerPage - Render(header).Count - Render(footer).Count
                 - (Document.Pages.Count == 0 ? Render(reportHeader).Count : 0));
             Action flush = () =>
             {
                 var page = new Document.Page();
-                if (Document.Pages.Count == 0) page.Lines.AddRange(Render(reportHeader));
-                page.Lines.AddRange(Render(header));
-                page.Lines.AddRange(lines);
-                page.Lines.AddRange(Render(footer));
+                var rows = (Document.Pages.Count == 0 ? Render(reportHeader) : new List<Row>()).Concat(Render(header)).Concat(lines).Concat(Render(footer));
+                foreach (var row in rows) { page.Lines.Add(row.Text); page.Cells.Add(row.Cells); }
                 Document.Pages.Add(page);
-                lines = new List<string>();
+                lines = new List<Row>();
             };
-            Action<List<string>> put = block =>
+            Action<List<Row>> put = block =>
             {
                 foreach (var l in block) { if (lines.Count >= room()) flush(); lines.Add(l); }
             };
@@ -83,7 +81,7 @@ namespace DataDynamics.ActiveReports
                     }
                 }
                 first = false;
-                put(new List<string> { Line(Detail, row) });
+                put(new List<Row> { Line(Detail, row) });
             }
             if (!first && groupFooter != null) put(Render(groupFooter, null));
             put(Render(reportFooter));
@@ -142,26 +140,30 @@ namespace DataDynamics.ActiveReports
             return Convert.ToString(v);
         }
 
-        // A row of controls put in columns by Location.X (1 inch = 10 characters).
-        private string Line(Section s, object row, IEnumerable<ARControl> controls = null)
+        private class Row { public string Text; public string[] Cells; }
+
+        // A row of controls put in columns by Location.X (1 inch = 10 characters); the cells are the controls' texts.
+        private Row Line(Section s, object row, IEnumerable<ARControl> controls = null)
         {
             var sb = new StringBuilder();
+            var cells = new List<string>();
             foreach (var c in (controls ?? s.Controls.Cast<ARControl>()).Where(c => c.Visible).OrderBy(c => c.Left))
             {
                 int col = (int)Math.Round(c.Left * 10);
                 if (sb.Length < col) sb.Append(' ', col - sb.Length);
                 else if (sb.Length > 0 && sb[sb.Length - 1] != ' ') sb.Append(' ');
-                sb.Append(Text(c, row));
+                cells.Add(Text(c, row));
+                sb.Append(cells[cells.Count - 1]);
             }
             string line = sb.ToString().TrimEnd();
             int width = (int)Math.Round(PrintWidth * 10);
-            return width > 0 && line.Length > width ? line.Substring(0, width) : line;
+            return new Row { Text = width > 0 && line.Length > width ? line.Substring(0, width) : line, Cells = cells.ToArray() };
         }
 
         // A section other than Detail: one line per distinct Top of its controls.
-        private List<string> Render(Section s, object row = null)
+        private List<Row> Render(Section s, object row = null)
         {
-            var result = new List<string>();
+            var result = new List<Row>();
             if (s == null || !s.Visible) return result;
             foreach (var g in s.Controls.Cast<ARControl>().Where(c => c.Visible).GroupBy(c => Math.Round(c.Top, 2)).OrderBy(g => g.Key))
                 result.Add(Line(s, row, g));

@@ -12,6 +12,8 @@ namespace DataDynamics.ActiveReports.Document
     public class Page
     {
         public List<string> Lines = new List<string>();
+        /// <summary>For each line, the texts of the controls it was made from (what a delimited export writes).</summary>
+        public List<string[]> Cells = new List<string[]>();
     }
 
     public class PagesCollection : CollectionBase
@@ -48,9 +50,11 @@ namespace DataDynamics.ActiveReports.Document
             LastPrintFile = file;
         }
 
-        internal string Join(string delimiter)
+        /// <summary>The pages' lines, pages separated by pageDelimiter; with a textDelimiter each line is its cells joined by it.</summary>
+        internal string Join(string pageDelimiter, string textDelimiter = null)
         {
-            return string.Join(delimiter, Pages.Cast<Page>().Select(p => string.Join(Environment.NewLine, p.Lines) + Environment.NewLine));
+            return string.Join(pageDelimiter, Pages.Cast<Page>().Select(p => string.Join(Environment.NewLine,
+                string.IsNullOrEmpty(textDelimiter) ? p.Lines : p.Cells.Select(c => string.Join(textDelimiter, c))) + Environment.NewLine));
         }
     }
 }
@@ -60,11 +64,14 @@ namespace DataDynamics.ActiveReports.Export.Text
     // Stand-in for the report engine's text export (DataDynamics.ActiveReports.Export.Text.TextExport), which no registry serves.
     public class TextExport
     {
-        public TextExport() { PageDelimiter = "\f"; }
+        public TextExport() { PageDelimiter = "\f"; Encoding = new System.Text.UTF8Encoding(false); }
         public string PageDelimiter { get; set; }
+        /// <summary>When set, each line is written as its fields separated by this text instead of laid out in columns.</summary>
+        public string TextDelimiter { get; set; }
+        public System.Text.Encoding Encoding { get; set; }
         public void Export(DataDynamics.ActiveReports.Document.Document document, string filePath)
         {
-            System.IO.File.WriteAllText(filePath, document.Join(PageDelimiter), new System.Text.UTF8Encoding(false));
+            System.IO.File.WriteAllText(filePath, document.Join(PageDelimiter, TextDelimiter), Encoding);
         }
     }
 }
