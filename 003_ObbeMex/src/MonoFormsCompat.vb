@@ -1,3 +1,5 @@
+' Mono の Windows Forms が .NET と違う振る舞いをする所を、ジョブが頼る範囲だけ補う。
+
 ''' <summary>
 ''' Enter キーでのフォーカス移動 (Enabled を False にしてすぐ True に戻す) のための補い。
 ''' .NET ではフォーカスのあるコントロールを使用不可にすると次のコントロールへフォーカスが移るが、
@@ -23,6 +25,24 @@ Partial Class SVMaskedTextBox
         MyBase.OnEnabledChanged(e)
         GS_MoveFocusOnDisable(Me)
     End Sub
+
+    ''' <summary>
+    ''' .NET ではマスクを外すと Text は入力された文字だけになるが、Mono ではリテラルが残る。
+    ''' MaskedValue はマスクを外して値を読むため、外す時は入力された文字だけを残す。
+    ''' </summary>
+    Public Shadows Property Mask As String
+        Get
+            Return MyBase.Mask
+        End Get
+        Set(ByVal value As String)
+            Dim fmt As MaskFormat = TextMaskFormat
+            TextMaskFormat = MaskFormat.ExcludePromptAndLiterals
+            Dim strInput As String = MyBase.Text
+            TextMaskFormat = fmt
+            MyBase.Mask = value
+            If value = "" Then MyBase.Text = strInput
+        End Set
+    End Property
 End Class
 
 Partial Class SVCharMask
