@@ -162,37 +162,34 @@ namespace TsqlGateway
         /// </summary>
         private static string IfSelect(List<Tok> st)
         {
-            var s = st.Where(t => !t.Trivia && !t.IsP(";")).ToList();
+            // positions in st (whitespace and comments kept, so each part goes on as it was written)
+            var s = Enumerable.Range(0, st.Count).Where(i => !st[i].Trivia && !st[i].IsP(";")).ToList();
             int depth = 0, sel = -1, els = -1, cases = 0;
-            for (int i = 1; i < s.Count; i++)
+            for (int k = 1; k < s.Count; k++)
             {
-                Tok t = s[i];
+                Tok t = st[s[k]];
                 if (t.IsP("(")) depth++;
                 else if (t.IsP(")")) depth--;
-                else if (depth == 0 && sel < 0 && t.Is("SELECT")) sel = i;
+                else if (depth == 0 && sel < 0 && t.Is("SELECT")) sel = k;
                 else if (depth == 0 && sel > 0 && t.Is("CASE")) cases++;
                 else if (depth == 0 && sel > 0 && t.Is("END") && cases > 0) cases--;
-                else if (depth == 0 && sel > 0 && cases == 0 && t.Is("ELSE")) { els = i; break; }
+                else if (depth == 0 && sel > 0 && cases == 0 && t.Is("ELSE")) { els = k; break; }
             }
             if (sel < 0) return null;
-            string cond = Fix(s.GetRange(1, sel - 1));
-            string a = Fix(s.GetRange(sel, (els < 0 ? s.Count : els) - sel));
-            string r = "SELECT * FROM (" + a + ") AS gw_if1 WHERE (" + cond + ") IS TRUE";
+            string Part(int fromK, int toK) // significant tokens fromK..toK-1 and the trivia between them
+            {
+                var l = st.GetRange(s[fromK], s[toK - 1] - s[fromK] + 1);
+                ApplyCommon(l);
+                return Join(l);
+            }
+            string cond = Part(1, sel);
+            string r = "SELECT * FROM (" + Part(sel, els < 0 ? s.Count : els) + ") AS gw_if1 WHERE (" + cond + ") IS TRUE";
             if (els > 0)
             {
-                var rest = s.GetRange(els + 1, s.Count - els - 1);
-                if (rest.Count == 0 || !rest[0].Is("SELECT")) return null;
-                r += " UNION ALL SELECT * FROM (" + Fix(rest) + ") AS gw_if2 WHERE (" + cond + ") IS NOT TRUE";
+                if (els + 1 >= s.Count || !st[s[els + 1]].Is("SELECT")) return null;
+                r += " UNION ALL SELECT * FROM (" + Part(els + 1, s.Count) + ") AS gw_if2 WHERE (" + cond + ") IS NOT TRUE";
             }
             return r;
-        }
-
-        private static string Fix(List<Tok> toks)
-        {
-            var l = new List<Tok>();
-            foreach (Tok t in toks) { if (l.Count > 0) l.Add(new Tok(K.Space, " ")); l.Add(t); }
-            ApplyCommon(l);
-            return Join(l);
         }
 
         private static readonly HashSet<string> TypeWords = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
