@@ -33,7 +33,7 @@ as_pg() {
     if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi
 }
 psql_su() { as_pg "$PG_BIN/psql" -X -q -h "$PGDATA" -p "$PG_PORT" -U postgres -v ON_ERROR_STOP=1 "$@"; }
-gw_running() { [ -f "$RUN_DIR/gateway.pid" ] && kill -0 "$(cat "$RUN_DIR/gateway.pid")" 2>/dev/null; }
+gw_running() { [ -f "$RUN_DIR/gateway.pid" ] && grep -qa TsqlGateway "/proc/$(cat "$RUN_DIR/gateway.pid")/cmdline" 2>/dev/null; }
 pg_running() { [ -f "$PGDATA/PG_VERSION" ] && as_pg "$PG_BIN/pg_ctl" -D "$PGDATA" status >/dev/null 2>&1; }
 
 if [ "${1:-}" = stop ]; then
