@@ -143,10 +143,10 @@ namespace TsqlGateway
             if (s[0].Is("DROP") && s.Count > 1 && (s[1].Is("PROCEDURE") || s[1].Is("PROC")))
             {
                 // DROP PROCEDURE x (frmChangePrice.7.vb ~439) before the CREATE PROCEDURE that
-                // ProcedureTranslator turns into a function.
+                // ProcedureTranslator turns into a function: DROP ROUTINE drops either kind.
                 List<Tok> l = new List<Tok>(st);
                 Tok kw = s[1];
-                kw.Text = "FUNCTION";
+                kw.Text = "ROUTINE";
                 ApplyCommon(l);
                 return Join(l);
             }
