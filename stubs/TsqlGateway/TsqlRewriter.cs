@@ -209,8 +209,8 @@ namespace TsqlGateway
                 {
                     l.RemoveRange(i, d - i + 1); i--; continue;
                 }
-                // ON [PRIMARY] / TEXTIMAGE_ON [PRIMARY] after CREATE TABLE (frmChangePrice.7.vb ~488).
-                if ((t.Is("ON") || t.Is("TEXTIMAGE_ON")) && NextSig(l, i) is int p && l[p].Is("PRIMARY") && l[p].Bracketed)
+                // ON [PRIMARY] after CREATE TABLE (frmChangePrice.7.vb ~488).
+                if (t.Is("ON") && NextSig(l, i) is int p && l[p].Is("PRIMARY") && l[p].Bracketed)
                 {
                     l.RemoveRange(i, p - i + 1); i--; continue;
                 }
@@ -228,7 +228,7 @@ namespace TsqlGateway
                 }
                 // Access #date# literals, should the Access path send them (Mod_Common.vb GF_TypeChangeSQL).
                 if (t.Kind == K.DateLit) { t.Kind = K.Str; t.Text = Quote(t.Text.Trim('#')); continue; }
-                // nvarchar / nchar / ntext / datetime types (clsPrintReportsMain.vb WrkCSV_List,
+                // nvarchar / datetime types (clsPrintReportsMain.vb WrkCSV_List, FrmChangePrice.8.vb,
                 // frmChangePrice.7.vb) and Access text(n) (clsPrintReportsMain.vb, Access path).
                 if (t.Kind == K.Word && !(PrevSig(l, i) is int pv && l[pv].IsP(".")))
                 {
@@ -251,10 +251,7 @@ namespace TsqlGateway
             switch (w.ToLowerInvariant())
             {
                 case "nvarchar": return "varchar";
-                case "nchar": return "char";
-                case "ntext": return "text";
-                case "datetime": case "smalldatetime": return "timestamp";
-                case "tinyint": return "smallint";
+                case "datetime": return "timestamp";
                 default: return null;
             }
         }
@@ -323,7 +320,7 @@ namespace TsqlGateway
                     if (last < 0) continue;
                     n = Join(l.GetRange(b.Value + 1, last - b.Value - 1)).Trim();
                 }
-                else if (l[b.Value].Kind == K.Num || l[b.Value].Text.StartsWith("@")) { n = l[b.Value].Text; last = b.Value; }
+                else if (l[b.Value].Kind == K.Num) { n = l[b.Value].Text; last = b.Value; }
                 else continue;
                 // end of this SELECT: the ')' closing its level, or the end of the statement
                 int depth = 0, end = l.Count;
