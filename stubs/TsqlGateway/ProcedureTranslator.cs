@@ -233,8 +233,8 @@ namespace TsqlGateway
                 int close = TsqlRewriter.Match(_t, _i);
                 string cols = Expr(_t.GetRange(_i, close - _i + 1));
                 _i = close + 1;
-                sb.Append(ind).Append("DROP TABLE IF EXISTS ").Append(TempName(name)).Append(";\n")
-                  .Append(ind).Append("CREATE TEMP TABLE ").Append(TempName(name)).Append(cols).Append(";\n");
+                // Dropped again on every way out (RETURN, end); an error rolls the creation back.
+                sb.Append(ind).Append("CREATE TEMP TABLE ").Append(TempName(name)).Append(cols).Append(";\n");
                 return;
             }
             if (t.Is("INSERT") || t.Is("UPDATE") || t.Is("DELETE") || t.Is("TRUNCATE") || t.Is("DROP") || t.Is("CREATE"))
