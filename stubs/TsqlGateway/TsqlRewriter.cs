@@ -75,7 +75,7 @@ namespace TsqlGateway
                     backups++;
                     string err = Backup(s, backup);
                     if (err != null) result.Error = err;
-                    text = NoOp(err);
+                    text = NoOp(err) + (s[s.Count - 1].IsP(";") ? ";" : "");
                 }
                 else
                 {
