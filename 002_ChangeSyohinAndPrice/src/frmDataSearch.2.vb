@@ -509,6 +509,10 @@ Partial Public Class frmDataSearch
 
             If objDB.GF_DBOpen() = False Then Exit Sub
             If objDB.GF_DBAdapter(strSQL, dtblResult, lstParams.ToArray()) = False Then Exit Sub
+            '列名は SQL の別名どおりにする（大文字小文字を変えて返すデータベースがあるため）
+            For Each objAlias As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(strSQL, " AS (\w+)")
+                If dtblResult.Columns.Contains(objAlias.Groups(1).Value) Then dtblResult.Columns(objAlias.Groups(1).Value).ColumnName = objAlias.Groups(1).Value
+            Next
 
             dtgDaityo.DataSource = Nothing
             dtgDaityo.DataSource = dtblResult
