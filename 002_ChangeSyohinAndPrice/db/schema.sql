@@ -115,6 +115,8 @@ CREATE TABLE MstShop (
     HanbaitenID integer NOT NULL, Shop_ID integer NOT NULL, Shop_CD varchar(4), Shop_Name varchar(50),
     Shop_BackUpOutputDrive varchar(255), DEL_FLG integer DEFAULT 0,
     PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0),
+    -- 税・10円未満の端数処理 (clsDaityoLower.3.vb PS_GetTaxDesimal、請求計算)
+    Shop_TaxDesimal integer DEFAULT 0, Shop_Under10YenDesimal integer DEFAULT 0,
     PRIMARY KEY (HanbaitenID, Shop_ID));
 
 -- システム設定 (FrmStart: 存在と Option_* 列を確認する)
