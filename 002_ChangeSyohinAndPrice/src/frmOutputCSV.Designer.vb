@@ -248,7 +248,7 @@ Partial Class frmOutputCSV
         Me.dgv_DeliveryInfo.RowHeadersVisible = False
         DataGridViewCellStyle6.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.dgv_DeliveryInfo.RowsDefaultCellStyle = DataGridViewCellStyle6
-        Me.dgv_DeliveryInfo.RowTemplate.Height = 21
+        Me.dgv_DeliveryInfo.RowTemplate.Height = 26
         Me.dgv_DeliveryInfo.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgv_DeliveryInfo.Size = New System.Drawing.Size(356, 120)
         Me.dgv_DeliveryInfo.TabIndex = 2
@@ -517,7 +517,7 @@ Partial Class frmOutputCSV
         Me.dgv_FromSyohinList.RowHeadersVisible = False
         DataGridViewCellStyle8.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.dgv_FromSyohinList.RowsDefaultCellStyle = DataGridViewCellStyle8
-        Me.dgv_FromSyohinList.RowTemplate.Height = 21
+        Me.dgv_FromSyohinList.RowTemplate.Height = 26
         Me.dgv_FromSyohinList.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgv_FromSyohinList.Size = New System.Drawing.Size(500, 256)
         Me.dgv_FromSyohinList.TabIndex = 598

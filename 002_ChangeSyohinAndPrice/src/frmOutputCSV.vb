@@ -882,6 +882,7 @@ Public Class frmOutputCSV
 
         '印刷に必要な情報を構造体に代入
         prp.strBaseDay = Format(GF_IntToDate(intInputYMD), "yyyyMMdd")
+        prp.enuPrintMode = clsPrintReportsMain.PrintMode.Preview   'ﾌﾟﾚﾋﾞｭ
 
         ''帳票タイプの設定
         If Me.rdo_PriceClient.Checked Then
