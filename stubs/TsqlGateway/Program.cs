@@ -72,6 +72,7 @@ namespace TsqlGateway
             TcpClient server = null;
             try
             {
+                _client.NoDelay = true; // each message goes out in pieces (type, length, body): no waiting for ACKs
                 _cs = _client.GetStream();
                 byte[] startup;
                 while (true)
@@ -83,7 +84,7 @@ namespace TsqlGateway
                     _cs.WriteByte((byte)'N'); // no SSL / GSS encryption here
                 }
                 ReadStartupParams(startup);
-                server = new TcpClient();
+                server = new TcpClient { NoDelay = true };
                 server.Connect(Program.Upstream);
                 _ss = server.GetStream();
                 _ss.Write(startup, 0, startup.Length);
