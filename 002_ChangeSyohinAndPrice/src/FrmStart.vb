@@ -311,7 +311,7 @@ Public Class FrmStart
         If PF_CheckVersion() = False Then
             Mod_MSG.GS_OkOnlyExclamationMSG("DBがバージョン対応前、または店舗マスタが不正です。" & vbCrLf & _
                   "お手数ですが、㈱サンプル商事までご連絡をお願い致します。")
-            PS_F9Run = False
+            Return False
         End If
 
         '2.0.0.0以降版

@@ -1,0 +1,95 @@
+Imports System.Runtime.InteropServices
+Imports System.Text
+
+'WinForms の画面を動かすテストは並列にしない
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' 画面テストの共通処理。データベースに繋がらない時の動きを固定し、
+''' 開いたメッセージボックスの文言を記録して閉じる。
+''' </summary>
+Public Module UiRunner
+
+    ''' <summary>
+    ''' 日本語の地域設定 (日付の書式) で、ODBC の DSN を空にして act を実行し、
+    ''' 表示されたメッセージ (表題|本文) を返す
+    ''' </summary>
+    Public Function GF_RunWithoutDsn(ByVal act As Action) As List(Of String)
+        Dim lstMsg As New List(Of String)
+        Dim tmr As New Timer With {.Interval = 100}
+        Dim strOld As String = Environment.GetEnvironmentVariable("ODBCSYSINI")
+        Dim strOldIni As String = Environment.GetEnvironmentVariable("ODBCINI")
+        Dim culOld As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        AddHandler tmr.Tick, Sub() PS_CloseMessageBoxes(lstMsg)
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
+            Environment.SetEnvironmentVariable("ODBCSYSINI", GF_NewTempFolder())
+            Environment.SetEnvironmentVariable("ODBCINI", Path.Combine(GF_NewTempFolder(), "odbc.ini"))
+            tmr.Start()
+            act()
+            Application.DoEvents()
+        Finally
+            tmr.Dispose()
+            Threading.Thread.CurrentThread.CurrentCulture = culOld
+            Environment.SetEnvironmentVariable("ODBCSYSINI", strOld)
+            Environment.SetEnvironmentVariable("ODBCINI", strOldIni)
+        End Try
+        Return lstMsg
+    End Function
+
+    Private Sub PS_CloseMessageBoxes(ByVal lstMsg As List(Of String))
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If frm.GetType.Name = "MessageBoxForm" Then
+                lstMsg.Add(frm.Text & "|" & CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                frm.DialogResult = DialogResult.OK
+            End If
+        Next
+    End Sub
+
+    Public Function GF_NewTempFolder() As String
+        Dim strPath As String = Path.Combine(Path.GetTempPath(), "ChangeSyohinAndPrice.Tests", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(strPath)
+        Return strPath
+    End Function
+
+#Region " X サーバーのトップレベルウィンドウ名 "
+    <DllImport("libX11.so.6")> Private Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")> Private Function XCloseDisplay(ByVal dpy As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Function XDefaultRootWindow(ByVal dpy As IntPtr) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")> Private Function XQueryTree(ByVal dpy As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Function XFetchName(ByVal dpy As IntPtr, ByVal w As IntPtr, ByRef name As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Function XFree(ByVal p As IntPtr) As Integer
+    End Function
+
+    ''' <summary>画面 (DISPLAY) に出ているトップレベルウィンドウの表題。Mono は UTF-8 のまま WM_NAME に書く</summary>
+    Public Function GF_TopWindowNames() As List(Of String)
+        Dim lstName As New List(Of String)
+        Dim dpy As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim root, parent, children, namePtr As IntPtr
+        Dim intCnt As Integer
+        Try
+            XQueryTree(dpy, XDefaultRootWindow(dpy), root, parent, children, intCnt)
+            For i As Integer = 0 To intCnt - 1
+                If XFetchName(dpy, Marshal.ReadIntPtr(children, i * IntPtr.Size), namePtr) <> 0 AndAlso namePtr <> IntPtr.Zero Then
+                    Dim bytName As New List(Of Byte)
+                    Do While Marshal.ReadByte(namePtr, bytName.Count) <> 0
+                        bytName.Add(Marshal.ReadByte(namePtr, bytName.Count))
+                    Loop
+                    lstName.Add(Encoding.UTF8.GetString(bytName.ToArray()))
+                    XFree(namePtr)
+                End If
+            Next
+            If children <> IntPtr.Zero Then XFree(children)
+        Finally
+            XCloseDisplay(dpy)
+        End Try
+        Return lstName
+    End Function
+#End Region
+
+End Module
