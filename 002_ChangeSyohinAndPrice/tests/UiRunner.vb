@@ -1,9 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Text
 
-'WinForms の画面を動かすテストは並列にしない
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' 画面テストの共通処理。データベースに繋がらない時の動きを固定し、
 ''' 開いたメッセージボックスの文言を記録して閉じる。
