@@ -158,6 +158,41 @@ Public Class PriceChangeTests
         End Using
     End Sub
 
+    'プレビュー画面（画面の高さで frmPrint / frmPrintXGA）：先頭・前・次・最終頁、拡大・縮小、印刷、終了
+    <Theory>
+    <InlineData("frmPrint")>
+    <InlineData("frmPrintXGA")>
+    Public Sub Preview_MovesPagesZoomsPrintsAndCloses(ByVal strForm As String)
+        Dim rpt As New DataDynamics.ActiveReports.ActiveReport3 With {.LinesPerPage = 10}
+        Dim t As New DataTable
+        t.Columns.Add("No", GetType(Integer))
+        For i As Integer = 1 To 25 : t.Rows.Add(i) : Next
+        rpt.Detail.Controls.Add(New DataDynamics.ActiveReports.TextBox With {.DataField = "No", .OutputFormat = "行0"})
+        rpt.DataSource = t
+        Dim frm As Form = CType(Activator.CreateInstance(GetType(frmPrint).Assembly.GetType("ChangeSyohinAndPrice." & strForm, True)), Form)
+        CallByName(frm, "SetDefineClass", CallType.Method, rpt)
+        frm.Show()
+        Dim viewer = CType(GF_Member(frm, "Viewer"), DataDynamics.ActiveReports.Viewer.Viewer)
+        Do Until viewer.Document.Pages.Count > 0 : Application.DoEvents() : Loop
+        Dim key = Sub(k As Keys) GF_Call(frm, "frmPrint_KeyDown", frm, New KeyEventArgs(k))
+        Dim pages As New List(Of Integer)
+
+        For Each k In {Keys.F8, Keys.F7, Keys.F6, Keys.F6, Keys.F6, Keys.F5, Keys.F7}
+            key(k)
+            pages.Add(viewer.ReportViewer.CurrentPage)
+        Next
+        Dim sngZoom As Single = viewer.ReportViewer.Zoom
+        key(Keys.F4) : key(Keys.F4) : key(Keys.F3)
+        Dim msgs = GF_Messages(Sub() key(Keys.F9))
+        key(Keys.F12)
+
+        Assert.Equal({3, 3, 2, 1, 1, 1, 2}, pages)
+        Assert.Equal(sngZoom + 0.1, viewer.ReportViewer.Zoom, 3)
+        Assert.Equal({"帳票を出力しますか？"}, msgs)
+        Assert.Contains("行25", IO.File.ReadAllText(viewer.Document.LastPrintFile))
+        Assert.False(frm.Visible)
+    End Sub
+
     <Fact>
     Public Sub CheckedMistakes_ShowTheProgramsMessages()
         Using frm As FrmChangePrice = PF_OpenForm("2026/12/21")
