@@ -34,6 +34,8 @@ Public Class StartTests
                 Assert.Contains("確認メッセージ", lstName)
             Finally
                 If Not prc.HasExited Then prc.Kill()
+                prc.WaitForExit()
+                Directory.Delete(strDir, True)
             End Try
         End Using
     End Sub
