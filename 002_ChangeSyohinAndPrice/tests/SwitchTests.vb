@@ -79,6 +79,37 @@ Public Class SwitchTests
         Assert.Empty(PF_Rows("SELECT * FROM TblRockInfo"))
     End Sub
 
+    'バックアップ「はい」: 防護を取ったあとでデータベースのバックアップを作ってから切り替える
+    <Fact>
+    Public Sub Backup_IsMadeBeforeTheSwitch_WhenAnsweredYes()
+        GS_ResetDatabase()
+        g_strBackUpDataFullPass = ""
+        Using frm = PF_Form("2026/12/21", "101", "401")
+            Dim lstMsg = PF_F9(frm, DialogResult.Yes)
+
+            Assert.Equal({"実行前にバックアップを作成しますか？", "切替対象となる契約はありませんでした。"}, lstMsg.ToArray())
+        End Using
+        Dim strFile As String = Replace(g_strBackUpDataFullPass, "\", "/")
+        Assert.EndsWith("Tool_DMC.bak", strFile)
+        Assert.True(IO.File.Exists(strFile))
+        IO.File.Delete(strFile)
+    End Sub
+
+    '履歴のない契約（契約 5）は処理できず、その顧客の名前を出して止まる。それまでの顧客の切替は残る
+    <Fact>
+    Public Sub Switch_StopsAtAContractWithoutHistory_NamingItsClient()
+        GS_ResetDatabase()
+        Using frm = PF_Form("2026/12/21", "401", "101")
+            Dim lstMsg = PF_F9(frm, DialogResult.No)
+
+            Assert.StartsWith("顧客：000003 佐藤 次郎", lstMsg.Last())
+            Assert.Contains("処理中にエラーが発生しました。", lstMsg.Last())
+        End Using
+        Assert.Equal({"1 20261221", "3 20261221", "5 0", "8 0", "10 0", "11 0", "12 0"},
+                     PF_Rows("SELECT ContractID, DeliveryEndYMD FROM TblContract WHERE Syo_ID IN (1, 5) AND ContractID <> 7 ORDER BY ContractID"))
+        Assert.Empty(PF_Rows("SELECT * FROM TblRockInfo"))
+    End Sub
+
     '入力の誤りは画面のメッセージで止まり、防護（TblRockInfo）は残らない
     <Theory>
     <InlineData("2026/12/21", "401", "", "切替元の商品が選択されていません。")>
