@@ -89,7 +89,7 @@ namespace DataDynamics.ActiveReports
             ReportEnd?.Invoke(this, EventArgs.Empty);
         }
 
-        // One record per FetchData: bound rows of the DataSource, or (unbound) until the handler sets EOF.
+        // One record per FetchData: bound rows of the DataSource, or (unbound) until the handler sets EOF; no rows without either.
         private IEnumerable<object> Rows()
         {
             IEnumerable source = null;
@@ -104,7 +104,7 @@ namespace DataDynamics.ActiveReports
                 var reader = (IDataReader)DataSource;
                 while (reader.Read()) { Fetch(); yield return reader; }
             }
-            else
+            else if (FetchData != null)
             {
                 while (!Fetch()) yield return null;
             }
