@@ -324,6 +324,8 @@ CREATE TABLE TblContract (
     DeliveryStartYMD integer, DeliveryEndYMD integer DEFAULT 0,
     DeliveryStopStartYMD integer DEFAULT 0, DeliveryStopEndYMD integer DEFAULT 0,
     PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0),
+    -- 配送コース区分 (FrmSelectMenu.vb 履歴再作成が履歴の無い契約の行へ写す)
+    DeliveryCourseKBN integer DEFAULT 0,
     PRIMARY KEY (HanbaitenID, ShopID, ContractID));
 
 -- 契約履歴: P* = 変更前、無印 = 変更後。ActionID 0 追加 / 2 商品変更(元) / 3 休止 / 4 商品変更(先) /
