@@ -174,7 +174,7 @@ Partial Class FrmChangePrice
         Me.dgv_FromSyohinList.RowHeadersVisible = False
         DataGridViewCellStyle2.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.dgv_FromSyohinList.RowsDefaultCellStyle = DataGridViewCellStyle2
-        Me.dgv_FromSyohinList.RowTemplate.Height = 21
+        Me.dgv_FromSyohinList.RowTemplate.Height = 26
         Me.dgv_FromSyohinList.Size = New System.Drawing.Size(703, 360)
         Me.dgv_FromSyohinList.TabIndex = 588
         Me.dgv_FromSyohinList.TabStop = False
