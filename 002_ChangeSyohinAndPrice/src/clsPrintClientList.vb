@@ -78,7 +78,7 @@ Public Class clsPrintClientList
         End Try
 
         Me.DataSource = dtblList
-        PS_SetLayout(sttInfo, PF_GetShopName(sttInfo.intShopID))
+        PS_SetLayout(sttInfo, GF_GetShopName(sttInfo.intShopID))
 
         If sttInfo.enuPrintMode = clsPrintReportsMain.PrintMode.Print Then
             Me.Run(False)
@@ -281,7 +281,7 @@ Public Class clsPrintClientList
     '****************************************************************
     '　機能：見出しに出す店舗名（-1 は全店）
     '****************************************************************
-    Private Function PF_GetShopName(ByVal in_intShopID As Integer) As String
+    Friend Shared Function GF_GetShopName(ByVal in_intShopID As Integer) As String
         Dim objDB As New clsDB
         Dim dtblShop As New DataTable
 

@@ -50,7 +50,7 @@ Public Class clsReportTaxKbnChangeClientList
         End Try
 
         Me.DataSource = dtblData
-        PS_SetLayout(PF_GetShopName(in_intShopID))
+        PS_SetLayout(clsPrintClientList.GF_GetShopName(in_intShopID))
     End Sub
 #End Region
 
@@ -119,26 +119,6 @@ Public Class clsReportTaxKbnChangeClientList
 
         strSQL &= " ORDER BY ClientCD, Syo_CD, Branch_CD, TargetYMD"
         Return strSQL
-    End Function
-
-    '****************************************************************
-    '　機能：見出しに出す店舗名（-1 は全店）
-    '****************************************************************
-    Private Function PF_GetShopName(ByVal in_intShopID As Integer) As String
-        Dim objDB As New clsDB
-        Dim dtblShop As New DataTable
-
-        If in_intShopID = -1 Then Return "全店"
-        Try
-            If objDB.GF_DBOpen() AndAlso _
-               objDB.GF_DBAdapter("SELECT Shop_Name FROM MstShop WHERE Shop_ID = ? AND HanbaitenID = ?", dtblShop, New Object() {in_intShopID, gintHanbaitenId}) AndAlso _
-               dtblShop.Rows.Count > 0 Then
-                Return CStr(GS_NullToIIf(dtblShop.Rows(0)(0), ""))
-            End If
-        Finally
-            objDB.GS_DBClose()
-        End Try
-        Return ""
     End Function
 
     '****************************************************************
