@@ -113,13 +113,16 @@ Public Class StartMenuTests
 
     ''' <summary>
     ''' ジョブ3: 履歴再作成 (Access の DSN: DELETE * と #日付# の文)。曜日の本数が無い最初の履歴を持つ契約 4 は
-    ''' 履歴を消して契約から作り直し、履歴の無い契約 5 には行を足し、単価変更の行だけの契約 6 には元の行を足す。
+    ''' 履歴を消して契約から作り直し、履歴の無い契約 5 には行を足し、単価変更の行だけの契約 6 には元の行を足し、
+    ''' 後から重なった追加の行 (契約 8) は消す。
     ''' 後では通常契約のどれも 1 から振り直した履歴を持ち、1 番は追加 (ActionID 0)、最後の行が契約と合う。
     ''' </summary>
     <Fact>
     Public Sub HistoryRebuildMatchesContracts()
         GS_ResetDatabase()
-        PS_Execute("INSERT INTO TblContractRireki (HanbaitenID, ShopID, ClientID, ContractID, RirekiID, ChangeDate, AddNewFlg, ActionID, PMon, PSun, Sun, PCNAME, ADDDATE) VALUES (1, 1, 3, 4, 1, 20260226, 1, 3, 0, 0, 2, 'SAMPLE', '2026-02-26 10:00:00')")
+        Const INS As String = "INSERT INTO TblContractRireki (HanbaitenID, ShopID, ClientID, ContractID, RirekiID, ChangeDate, AddNewFlg, ActionID, PMon, Mon, PCNAME, ADDDATE) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
+        PS_Execute(INS, 1, 1, 3, 4, 1, 20260226, 1, 3, 0, 0, "SAMPLE", #2/26/2026 10:00:00 AM#)
+        PS_Execute(INS, 1, 1, 5, 8, 2, 20261126, 0, 0, 2, 2, "SAMPLE", #11/26/2026 10:00:00 AM#)
         Dim frm As FrmSelectMenu = PF_Menu("", "DMC For Access")
         Try
             Assert.Equal({"履歴再作成は正常に完了しました。"}, GF_Messages(Sub() GF_Call(frm, "Button1_Click", frm, EventArgs.Empty)))
