@@ -1,4 +1,4 @@
-''' <summary>各画面: リソースとメンバーが揃い、データベースが無くても開けること</summary>
+''' <summary>各画面: リソースとメンバーが揃い、開けること</summary>
 Public Class FormTests
 
     ''' <summary>
@@ -18,7 +18,7 @@ Public Class FormTests
         Dim blnShown As Boolean
         Mod_Value.g_strDataSource = "DMC For Access"
         If strForm.StartsWith("frmPrint") Then CallByName(frm, "SetDefineClass", CallType.Method, New DataDynamics.ActiveReports.ActiveReport3 With {.DataSource = New DataTable})
-        Dim lstMsg As List(Of String) = GF_RunWithoutDsn(Sub()
+        Dim lstMsg As List(Of String) = GF_RunAndCloseMessages(Sub()
                                                              frm.Show()
                                                              For i As Integer = 1 To 20
                                                                  Application.DoEvents()
@@ -37,7 +37,7 @@ Public Class FormTests
         Dim frm As New frmOutputCSV
         Dim blnF8, blnF9 As Boolean
         Mod_Value.g_strDataSource = "DMC For Access"
-        GF_RunWithoutDsn(Sub()
+        GF_RunAndCloseMessages(Sub()
                              frm.Show()
                              blnF8 = frm.Controls.Find("btn_F8", True)(0).Visible
                              blnF9 = frm.Controls.Find("btn_F9", True)(0).Visible

@@ -2,34 +2,27 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 
 ''' <summary>
-''' 画面テストの共通処理。データベースに繋がらない時の動きを固定し、
-''' 開いたメッセージボックスの文言を記録して閉じる。
+''' 画面テストの共通処理。開いたメッセージボックスの文言を記録して閉じる。
 ''' </summary>
 Public Module UiRunner
 
     ''' <summary>
-    ''' 日本語の地域設定 (日付の書式) で、ODBC の DSN を空にして act を実行し、
-    ''' 表示されたメッセージ (表題|本文) を返す
+    ''' 日本語の地域設定 (日付の書式) で act を実行し、表示されたメッセージ (表題|本文) を返す。
+    ''' DSN は外さない: unixODBC は最初に読んだ ODBCSYSINI / ODBCINI を覚えるので、途中で変えると後のテストの接続が壊れる
     ''' </summary>
-    Public Function GF_RunWithoutDsn(ByVal act As Action) As List(Of String)
+    Public Function GF_RunAndCloseMessages(ByVal act As Action) As List(Of String)
         Dim lstMsg As New List(Of String)
         Dim tmr As New Timer With {.Interval = 100}
-        Dim strOld As String = Environment.GetEnvironmentVariable("ODBCSYSINI")
-        Dim strOldIni As String = Environment.GetEnvironmentVariable("ODBCINI")
         Dim culOld As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         AddHandler tmr.Tick, Sub() PS_CloseMessageBoxes(lstMsg)
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
-            Environment.SetEnvironmentVariable("ODBCSYSINI", GF_NewTempFolder())
-            Environment.SetEnvironmentVariable("ODBCINI", Path.Combine(GF_NewTempFolder(), "odbc.ini"))
             tmr.Start()
             act()
             Application.DoEvents()
         Finally
             tmr.Dispose()
             Threading.Thread.CurrentThread.CurrentCulture = culOld
-            Environment.SetEnvironmentVariable("ODBCSYSINI", strOld)
-            Environment.SetEnvironmentVariable("ODBCINI", strOldIni)
         End Try
         Return lstMsg
     End Function
