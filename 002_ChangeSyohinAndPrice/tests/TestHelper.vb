@@ -36,14 +36,14 @@ Friend Module TestHelper
         End Using
     End Function
 
-    ''' <summary>action の間に出たメッセージボックスの本文を記録し、answer で閉じる</summary>
-    Friend Function GF_Messages(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK) As List(Of String)
+    ''' <summary>action の間に出たメッセージボックスの本文 (blnWithTitle なら 表題|本文) を記録し、answer で閉じる</summary>
+    Friend Function GF_Messages(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK, Optional ByVal blnWithTitle As Boolean = False) As List(Of String)
         Dim found As New List(Of String)
         Dim tm As New Timer With {.Interval = 100}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                     If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso f.DialogResult = DialogResult.None Then
-                                        found.Add(CStr(f.GetType().GetField("msgbox_text", ANY_MEMBER).GetValue(f)))
+                                        found.Add(If(blnWithTitle, f.Text & "|", "") & CStr(f.GetType().GetField("msgbox_text", ANY_MEMBER).GetValue(f)))
                                         f.DialogResult = answer
                                     End If
                                 Next

@@ -11,30 +11,17 @@ Public Module UiRunner
     ''' DSN は外さない: unixODBC は最初に読んだ ODBCSYSINI / ODBCINI を覚えるので、途中で変えると後のテストの接続が壊れる
     ''' </summary>
     Public Function GF_RunAndCloseMessages(ByVal act As Action) As List(Of String)
-        Dim lstMsg As New List(Of String)
-        Dim tmr As New Timer With {.Interval = 100}
         Dim culOld As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        AddHandler tmr.Tick, Sub() PS_CloseMessageBoxes(lstMsg)
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
-            tmr.Start()
-            act()
-            Application.DoEvents()
+            Return GF_Messages(Sub()
+                                   act()
+                                   Application.DoEvents()
+                               End Sub, blnWithTitle:=True)
         Finally
-            tmr.Dispose()
             Threading.Thread.CurrentThread.CurrentCulture = culOld
         End Try
-        Return lstMsg
     End Function
-
-    Private Sub PS_CloseMessageBoxes(ByVal lstMsg As List(Of String))
-        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If frm.GetType.Name = "MessageBoxForm" Then
-                lstMsg.Add(frm.Text & "|" & CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
-                frm.DialogResult = DialogResult.OK
-            End If
-        Next
-    End Sub
 
     Public Function GF_NewTempFolder() As String
         Dim strPath As String = Path.Combine(Path.GetTempPath(), "ChangeSyohinAndPrice.Tests", Guid.NewGuid.ToString("N"))
