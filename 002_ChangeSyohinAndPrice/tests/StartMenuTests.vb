@@ -9,8 +9,8 @@ Public Class StartMenuTests
 
 #Region "共通"
     'プログラムを一時フォルダへ写し、StartLogin.ini の LOGIN を strLogin にして mono で起動する。
-    'メニュー (機能選択 [ 販売店名 ]) が出るまで待ち、出た表題を返す
-    Private Shared Function PF_RunProgram(ByVal strLogin As String) As String
+    'メニュー (機能選択 [ 販売店名 ]) が出るまで待ち、出た表題を返す。act があれば、メニューが出た所でそれを行う
+    Private Shared Function PF_RunProgram(ByVal strLogin As String, Optional ByVal act As Action = Nothing) As String
         Dim strDir As String = GF_NewTempFolder()
         Dim strTitle As String = Nothing
         For Each strFile As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
@@ -31,6 +31,7 @@ Public Class StartMenuTests
                     strTitle = GF_TopWindowNames().FirstOrDefault(Function(s) s.StartsWith("機能選択"))
                     If strTitle IsNot Nothing OrElse prc.HasExited Then Exit For
                 Next
+                If strTitle IsNot Nothing AndAlso act IsNot Nothing Then act()
             Finally
                 If Not prc.HasExited Then prc.Kill()
                 prc.WaitForExit()
@@ -38,6 +39,17 @@ Public Class StartMenuTests
             End Try
         End Using
         Return strTitle
+    End Function
+
+    '画面 (DISPLAY) を xdotool で操作し、その出力を返す。intWaitMs だけ待ってから戻る
+    Private Shared Function PF_Xdo(ByVal strArgs As String, Optional ByVal intWaitMs As Integer = 0) As String
+        Dim psi As New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using prc As Process = Process.Start(psi)
+            Dim strOut As String = prc.StandardOutput.ReadToEnd()
+            prc.WaitForExit()
+            Threading.Thread.Sleep(intWaitMs)
+            Return strOut
+        End Using
     End Function
 
     'ログインしてメニューを作り、表示する (Load まで走る)
@@ -71,6 +83,39 @@ Public Class StartMenuTests
     Public Sub StartLogsInOnBothDsnsAndReachesMenu()
         Assert.Equal("機能選択 [ サンプル販売店 ]  [Ver.0000]", PF_RunProgram("dmcadmin"))
         Assert.Equal("機能選択 [ サンプル販売店 ]  [Ver.0000]", PF_RunProgram("default"))
+    End Sub
+
+    ''' <summary>
+    ''' ジョブ1～2: 再接続。起動して自動ログインしたメニューで F8 を押すと接続先選択画面が接続の入力欄とともに残り、
+    ''' メニューは開き直さない。そこで空のユーザーIDの F9 はメッセージ一つで止まり、ユーザーIDを入れた F9 でメニューへ進む。
+    ''' (キーはマウスポインタの下のウィンドウへ届く)
+    ''' </summary>
+    <Fact>
+    Public Sub ReconnectReturnsToConnectScreen()
+        Dim ptUser As Point
+        Using frm As New FrmStart
+            Dim ctl As Control = CType(GF_Member(frm, "txtUserID"), Control)
+            ptUser = ctl.Location + New Size(ctl.Width \ 2, ctl.Height \ 2)
+        End Using
+        Dim PF_Shown As Func(Of String, Boolean) = Function(strName) GF_ShownWindow(strName) <> IntPtr.Zero
+        Dim PS_ClickUser As Action = Sub() PF_Xdo("mousemove --window " & GF_ShownWindow("接続先選択画面").ToInt64() & " " & ptUser.X & " " & ptUser.Y & " click 1", 300)
+        Dim lstSeen As New List(Of Boolean)
+        PF_RunProgram("dmcadmin", Sub()
+                                      PF_Xdo("mousemove --window " & GF_ShownWindow("機能選択").ToInt64() & " 20 20 key F8", 5000)
+                                      lstSeen.AddRange({PF_Shown("接続先選択画面"), PF_Shown("機能選択")})
+                                      PS_ClickUser()
+                                      PF_Xdo("key End")
+                                      PF_Xdo("key --repeat 20 BackSpace")
+                                      PF_Xdo("key F9", 2000)
+                                      lstSeen.AddRange({PF_Shown("確認メッセージ"), PF_Shown("機能選択")})
+                                      PF_Xdo("key Return", 3000)
+                                      lstSeen.AddRange({PF_Shown("確認メッセージ"), PF_Shown("機能選択")})
+                                      PS_ClickUser()
+                                      PF_Xdo("type dmcadmin")
+                                      PF_Xdo("key F9", 5000)
+                                      lstSeen.Add(PF_Shown("機能選択"))
+                                  End Sub)
+        Assert.Equal({True, False, True, False, False, False, True}, lstSeen)
     End Sub
 
     ''' <summary>

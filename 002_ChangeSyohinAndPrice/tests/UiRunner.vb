@@ -42,22 +42,51 @@ Public Module UiRunner
     End Function
     <DllImport("libX11.so.6")> Private Function XFree(ByVal p As IntPtr) As Integer
     End Function
+    <DllImport("libX11.so.6")> Private Function XGetWindowAttributes(ByVal dpy As IntPtr, ByVal w As IntPtr, ByRef attr As XWindowAttributes) As Integer
+    End Function
+
+    'Xlib の XWindowAttributes (map_state が IsViewable = 2 なら表示中)
+    <StructLayout(LayoutKind.Sequential)> Private Structure XWindowAttributes
+        Public x, y, width, height, border_width, depth As Integer
+        Public visual, root As IntPtr
+        Public [class], bit_gravity, win_gravity, backing_store As Integer
+        Public backing_planes, backing_pixel As IntPtr
+        Public save_under As Integer
+        Public colormap As IntPtr
+        Public map_installed, map_state As Integer
+        Public all_event_masks, your_event_mask, do_not_propagate_mask As IntPtr
+        Public override_redirect As Integer
+        Public screen As IntPtr
+    End Structure
+
+    ''' <summary>画面に表示されているトップレベルウィンドウのうち、表題が strName で始まるもの (無ければ IntPtr.Zero)</summary>
+    Public Function GF_ShownWindow(ByVal strName As String) As IntPtr
+        Return PF_TopWindows(True).FirstOrDefault(Function(w) w.Value.StartsWith(strName)).Key
+    End Function
 
     ''' <summary>画面 (DISPLAY) に出ているトップレベルウィンドウの表題。Mono は UTF-8 のまま WM_NAME に書く</summary>
     Public Function GF_TopWindowNames() As List(Of String)
-        Dim lstName As New List(Of String)
+        Return PF_TopWindows(False).Select(Function(w) w.Value).ToList()
+    End Function
+
+    'トップレベルウィンドウとその表題 (blnShownOnly なら表示中のものだけ)
+    Private Function PF_TopWindows(ByVal blnShownOnly As Boolean) As List(Of KeyValuePair(Of IntPtr, String))
+        Dim lstName As New List(Of KeyValuePair(Of IntPtr, String))
         Dim dpy As IntPtr = XOpenDisplay(IntPtr.Zero)
         Dim root, parent, children, namePtr As IntPtr
         Dim intCnt As Integer
         Try
             XQueryTree(dpy, XDefaultRootWindow(dpy), root, parent, children, intCnt)
             For i As Integer = 0 To intCnt - 1
-                If XFetchName(dpy, Marshal.ReadIntPtr(children, i * IntPtr.Size), namePtr) <> 0 AndAlso namePtr <> IntPtr.Zero Then
+                Dim w As IntPtr = Marshal.ReadIntPtr(children, i * IntPtr.Size)
+                Dim attr As New XWindowAttributes
+                If blnShownOnly AndAlso (XGetWindowAttributes(dpy, w, attr) = 0 OrElse attr.map_state <> 2) Then Continue For
+                If XFetchName(dpy, w, namePtr) <> 0 AndAlso namePtr <> IntPtr.Zero Then
                     Dim bytName As New List(Of Byte)
                     Do While Marshal.ReadByte(namePtr, bytName.Count) <> 0
                         bytName.Add(Marshal.ReadByte(namePtr, bytName.Count))
                     Loop
-                    lstName.Add(Encoding.UTF8.GetString(bytName.ToArray()))
+                    lstName.Add(New KeyValuePair(Of IntPtr, String)(w, Encoding.UTF8.GetString(bytName.ToArray())))
                     XFree(namePtr)
                 End If
             Next
