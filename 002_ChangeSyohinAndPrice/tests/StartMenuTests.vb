@@ -112,7 +112,11 @@ Public Class StartMenuTests
                                       lstSeen.AddRange({PF_Shown("確認メッセージ"), PF_Shown("機能選択")})
                                       PS_ClickUser()
                                       PF_Xdo("type dmcadmin")
-                                      PF_Xdo("key F9", 5000)
+                                      PF_Xdo("key F9")
+                                      Dim dtEnd As Date = Now.AddSeconds(30)
+                                      Do Until PF_Shown("機能選択") OrElse Now > dtEnd
+                                          Threading.Thread.Sleep(500)
+                                      Loop
                                       lstSeen.Add(PF_Shown("機能選択"))
                                   End Sub)
         Assert.Equal({True, False, True, False, False, False, True}, lstSeen)
