@@ -41,16 +41,13 @@ Public Class StartMenuTests
         Return strTitle
     End Function
 
-    '画面 (DISPLAY) を xdotool で操作し、その出力を返す。intWaitMs だけ待ってから戻る
-    Private Shared Function PF_Xdo(ByVal strArgs As String, Optional ByVal intWaitMs As Integer = 0) As String
-        Dim psi As New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using prc As Process = Process.Start(psi)
-            Dim strOut As String = prc.StandardOutput.ReadToEnd()
+    '画面 (DISPLAY) を xdotool で操作する。intWaitMs だけ待ってから戻る
+    Private Shared Sub PS_Xdo(ByVal strArgs As String, Optional ByVal intWaitMs As Integer = 0)
+        Using prc As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False})
             prc.WaitForExit()
-            Threading.Thread.Sleep(intWaitMs)
-            Return strOut
         End Using
-    End Function
+        Threading.Thread.Sleep(intWaitMs)
+    End Sub
 
     'ログインしてメニューを作り、表示する (Load まで走る)
     Private Shared Function PF_Menu(ByVal strUser As String, ByVal strDataSource As String) As FrmSelectMenu
@@ -98,21 +95,21 @@ Public Class StartMenuTests
             ptUser = ctl.Location + New Size(ctl.Width \ 2, ctl.Height \ 2)
         End Using
         Dim PF_Shown As Func(Of String, Boolean) = Function(strName) GF_ShownWindow(strName) <> IntPtr.Zero
-        Dim PS_ClickUser As Action = Sub() PF_Xdo("mousemove --window " & GF_ShownWindow("接続先選択画面").ToInt64() & " " & ptUser.X & " " & ptUser.Y & " click 1", 300)
+        Dim PS_ClickUser As Action = Sub() PS_Xdo("mousemove --window " & GF_ShownWindow("接続先選択画面").ToInt64() & " " & ptUser.X & " " & ptUser.Y & " click 1", 300)
         Dim lstSeen As New List(Of Boolean)
         PF_RunProgram("dmcadmin", Sub()
-                                      PF_Xdo("mousemove --window " & GF_ShownWindow("機能選択").ToInt64() & " 20 20 key F8", 5000)
+                                      PS_Xdo("mousemove --window " & GF_ShownWindow("機能選択").ToInt64() & " 20 20 key F8", 5000)
                                       lstSeen.AddRange({PF_Shown("接続先選択画面"), PF_Shown("機能選択")})
                                       PS_ClickUser()
-                                      PF_Xdo("key End")
-                                      PF_Xdo("key --repeat 20 BackSpace")
-                                      PF_Xdo("key F9", 2000)
+                                      PS_Xdo("key End")
+                                      PS_Xdo("key --repeat 20 BackSpace")
+                                      PS_Xdo("key F9", 2000)
                                       lstSeen.AddRange({PF_Shown("確認メッセージ"), PF_Shown("機能選択")})
-                                      PF_Xdo("key Return", 3000)
+                                      PS_Xdo("key Return", 3000)
                                       lstSeen.AddRange({PF_Shown("確認メッセージ"), PF_Shown("機能選択")})
                                       PS_ClickUser()
-                                      PF_Xdo("type dmcadmin")
-                                      PF_Xdo("key F9")
+                                      PS_Xdo("type dmcadmin")
+                                      PS_Xdo("key F9")
                                       Dim dtEnd As Date = Now.AddSeconds(30)
                                       Do Until PF_Shown("機能選択") OrElse Now > dtEnd
                                           Threading.Thread.Sleep(500)
