@@ -342,10 +342,10 @@ namespace DataDynamics.ActiveReports.Converter
 					switch (project.CodeModel.Language)
 					{
 						case CodeModelLanguageConstants.vsCMLanguageCSharp:
-							templatePath = installDir + @"ItemTemplatesCache\Web\CSharp\" + System.Globalization.CultureInfo.CurrentCulture.LCID + @"\WebConfig.zip\WebConfig.vstemplate";
+							templatePath = installDir + @"ItemTemplatesCache\Web\CSharp\" + System.Globalization.CultureInfo.CurrentUICulture.LCID + @"\WebConfig.zip\WebConfig.vstemplate";
 							break;
 						case CodeModelLanguageConstants.vsCMLanguageVB:
-							templatePath = installDir + @"ItemTemplatesCache\Web\VisualBasic\" + System.Globalization.CultureInfo.CurrentCulture.LCID + @"\WebConfig.zip\WebConfig.vstemplate";
+							templatePath = installDir + @"ItemTemplatesCache\Web\VisualBasic\" + System.Globalization.CultureInfo.CurrentUICulture.LCID + @"\WebConfig.zip\WebConfig.vstemplate";
 							break;
 						default:
 							throw new ApplicationException("Language currently not supported.");

@@ -798,7 +798,7 @@ namespace DataDynamics.ActiveReports.Package
                         case EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp:
                         {
                             filename = vsDir + @"ItemTemplatesCache\Web\CSharp\"
-                                + CultureInfo.CurrentCulture.LCID +
+                                + CultureInfo.CurrentUICulture.LCID +
                                 @"\WebConfig.zip\WebConfig.vstemplate";
                         }
                         break;
@@ -807,7 +807,7 @@ namespace DataDynamics.ActiveReports.Package
                         case EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB:
                         {
                             filename = vsDir + @"ItemTemplatesCache\Web\VisualBasic\"
-                                + CultureInfo.CurrentCulture.LCID +
+                                + CultureInfo.CurrentUICulture.LCID +
                             @"\WebConfig.zip\WebConfig.vstemplate";
                         }
                         break;
