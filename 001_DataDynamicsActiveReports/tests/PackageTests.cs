@@ -119,10 +119,13 @@ public class PackageTests
     [Fact]
     public void Job20_ConvertWithoutTheIde_RewritesInPlace()
     {
-        var list = new ArrayList { new CSharpReport(Cs("rptSales.rpx"), Cs("rptSales.cs")) };
+        File.WriteAllText(Vb("rptClients.vb"), File.ReadAllText(Vb("rptClients.vb")).Replace("#Region", "    Public ds As System.Data.DataTable = Nothing\r\n#Region"));
+        var list = new ArrayList { new CSharpReport(Cs("rptSales.rpx"), Cs("rptSales.cs")), new VBReport(Vb("rptClients.rpx"), Vb("rptClients.vb")) };
         ARReportConverter.Convert(list);
         Assert.Null(((Report)list[0]).Error);
         Assert.Contains("this.txtPrice.OutputFormat = \"#,##0\";", Text(Cs("rptSales.cs")));
+        Assert.Contains("Me.ds = CType(Me.DataSource,System.Data.DataTable)", Text(Vb("rptClients.vb")));
+        Assert.Equal("picLogo.Image", (string)System.Xml.Linq.XDocument.Load(Cs("rptSales.resx")).Root.Element("data").Attribute("name"));
         Assert.True(new[] { Cs("rptSales.rpx"), Cs("rptSales.cs.old"), Cs("rptSales.resx") }.All(File.Exists));
     }
 

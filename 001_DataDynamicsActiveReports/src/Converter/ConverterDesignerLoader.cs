@@ -301,9 +301,7 @@ namespace DataDynamics.ActiveReports.Converter
 				writer.Generate();
 				writer.Close();
 			}
-			byte[] bytes = stream.ToArray();
-			// The caller reads the whole buffer back, so it is handed over exactly as long as the text.
-			return new MemoryStream(bytes, 0, bytes.Length, false, true);
+			return stream;
 		}
 
 		#endregion

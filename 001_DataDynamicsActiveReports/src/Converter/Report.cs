@@ -390,8 +390,8 @@ namespace DataDynamics.ActiveReports.Converter
 				//Search for the definition of ds member variable
 				string dsTypeName = string.Empty;
 				bool hasDataSource = false;
-				// Only the C# form of the ds field is matched here, whatever the subclass.
-				Match m = Regex.Match(codeText, "(public)\\s+(?<TypeName>\\S+)\\s*ds\\s*=\\s*null;");
+				// The ds field pattern is chosen by subclass, as in Modify.
+				Match m = Regex.Match(codeText, (this is VBReport) ? "(Public)\\s+ds\\s*As\\s*(?<TypeName>\\S+)\\s*=\\s*Nothing" : "(public)\\s+(?<TypeName>\\S+)\\s*ds\\s*=\\s*null;");
 				if(m.Success && m.Groups["TypeName"].Success)
 				{
 					dsTypeName = m.Groups["TypeName"].Value;
@@ -470,7 +470,7 @@ namespace DataDynamics.ActiveReports.Converter
 			if(mms == null)
 				return string.Empty;
 
-			byte[] bytes = mms.GetBuffer();
+			byte[] bytes = mms.ToArray();
 			int length = bytes.Length;
 
 			// An empty buffer means there is nothing to write, so no file is created.
