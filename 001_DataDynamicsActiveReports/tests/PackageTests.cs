@@ -81,6 +81,12 @@ public class PackageTests
         var reportDesigner = (ReportDesigner)designer.GetDesigner(designer.RootComponent);
         Assert.Equal(new object[] { "Code", "Name", "Price" }, reportDesigner.Items.Cast<object>());
         Assert.Equal(7u, P.Status(package, P.CmdSet, P.fieldsCmd));
+        foreach (uint cmd in new uint[] { DesignerCommands.Styles, DesignerCommands.Controls, DesignerCommands.Reports })
+        {
+            Assert.Equal(0, P.Exec(package, cmd));
+            Assert.Equal((int)cmd, reportDesigner.CurrentList);
+        }
+        Assert.Equal(0, P.Exec(package, DesignerCommands.SizeToGrid));
     }
 
     [Fact]

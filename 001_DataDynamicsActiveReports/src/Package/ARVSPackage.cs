@@ -349,6 +349,12 @@ namespace DataDynamics.ActiveReports.Package
                     case (uint)ARVsPackageCmdSet.fontsCmd:
                     case (uint)ARVsPackageCmdSet.colorsCmd:
                     case (uint)ARVsPackageCmdSet.imagesCmd:
+                    case (uint)ARVsPackageCmdSet.stylesCmd:
+                    case (uint)ARVsPackageCmdSet.controlsCmd:
+                    case (uint)ARVsPackageCmdSet.reportsCmd:
+                    case (uint)ARVsPackageCmdSet.sizeToGridCmd:
+                    case (uint)ARVsPackageCmdSet.sizeToHeightCmd:
+                    case (uint)ARVsPackageCmdSet.sizeToWidthCmd:
                     {
                         if (this.reportDesigner != null)
                         {
