@@ -1,7 +1,7 @@
 Partial Public Class FrmChangePrice
     Inherits System.Windows.Forms.Form
 
-    Protected WithEvents btnLock As ObbeMex.QuavoLix
+    Protected WithEvents btnLock As ObbeMex.SVButton
     Protected WithEvents cboShop As ObbeMex.SVCombo
 
 #Region "フォームロード処理 イベント"

@@ -39,7 +39,7 @@ Partial Class FrmChangePrice
         Me.col_Exclamation = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.pnl_SShop = New System.Windows.Forms.Panel
         Me.lblShop = New System.Windows.Forms.Label
-        Me.btnLock = New ObbeMex.QuavoLix
+        Me.btnLock = New ObbeMex.SVButton
         Me.cboShop = New ObbeMex.SVCombo
         Me.lbl_Week = New System.Windows.Forms.Label
         Me.Label6 = New System.Windows.Forms.Label

@@ -12,31 +12,31 @@ Partial Class frmDataSearch
         Me.dtgDaityo = New System.Windows.Forms.DataGridView
         Me.chkCtrl = New ObbeMex.SVCheckBox
         Me.Label38 = New System.Windows.Forms.Label
-        Me.btnESC = New ObbeMex.QuavoLix
+        Me.btnESC = New ObbeMex.SVButton
         Me.Label34 = New System.Windows.Forms.Label
-        Me.btnF12 = New ObbeMex.QuavoLix
+        Me.btnF12 = New ObbeMex.SVButton
         Me.Label35 = New System.Windows.Forms.Label
-        Me.btnF11 = New ObbeMex.QuavoLix
+        Me.btnF11 = New ObbeMex.SVButton
         Me.Label36 = New System.Windows.Forms.Label
-        Me.btnF10 = New ObbeMex.QuavoLix
+        Me.btnF10 = New ObbeMex.SVButton
         Me.Label37 = New System.Windows.Forms.Label
-        Me.btnF9 = New ObbeMex.QuavoLix
+        Me.btnF9 = New ObbeMex.SVButton
         Me.Label30 = New System.Windows.Forms.Label
-        Me.btnF8 = New ObbeMex.QuavoLix
+        Me.btnF8 = New ObbeMex.SVButton
         Me.Label31 = New System.Windows.Forms.Label
-        Me.btnF7 = New ObbeMex.QuavoLix
+        Me.btnF7 = New ObbeMex.SVButton
         Me.Label32 = New System.Windows.Forms.Label
-        Me.btnF6 = New ObbeMex.QuavoLix
+        Me.btnF6 = New ObbeMex.SVButton
         Me.Label33 = New System.Windows.Forms.Label
-        Me.btnF5 = New ObbeMex.QuavoLix
+        Me.btnF5 = New ObbeMex.SVButton
         Me.Label29 = New System.Windows.Forms.Label
-        Me.btnF4 = New ObbeMex.QuavoLix
+        Me.btnF4 = New ObbeMex.SVButton
         Me.Label28 = New System.Windows.Forms.Label
-        Me.btnF3 = New ObbeMex.QuavoLix
+        Me.btnF3 = New ObbeMex.SVButton
         Me.Label27 = New System.Windows.Forms.Label
-        Me.btnF2 = New ObbeMex.QuavoLix
+        Me.btnF2 = New ObbeMex.SVButton
         Me.Label26 = New System.Windows.Forms.Label
-        Me.btnF1 = New ObbeMex.QuavoLix
+        Me.btnF1 = New ObbeMex.SVButton
         Me.Label5 = New System.Windows.Forms.Label
         Me.cboBankName = New ObbeMex.SVCombo
         Me.cboShopSelect = New ObbeMex.SVCombo
@@ -866,21 +866,21 @@ Partial Class frmDataSearch
     Private components As System.ComponentModel.IContainer
     Friend WithEvents chkCtrl As ObbeMex.SVCheckBox
     Friend WithEvents Label38 As System.Windows.Forms.Label
-    Protected WithEvents btnESC As ObbeMex.QuavoLix
+    Protected WithEvents btnESC As ObbeMex.SVButton
     Friend WithEvents Label34 As System.Windows.Forms.Label
     Friend WithEvents Label35 As System.Windows.Forms.Label
-    Protected WithEvents btnF11 As ObbeMex.QuavoLix
+    Protected WithEvents btnF11 As ObbeMex.SVButton
     Friend WithEvents Label36 As System.Windows.Forms.Label
-    Protected WithEvents btnF10 As ObbeMex.QuavoLix
+    Protected WithEvents btnF10 As ObbeMex.SVButton
     Friend WithEvents Label37 As System.Windows.Forms.Label
     Friend WithEvents Label30 As System.Windows.Forms.Label
-    Protected WithEvents btnF8 As ObbeMex.QuavoLix
+    Protected WithEvents btnF8 As ObbeMex.SVButton
     Friend WithEvents Label31 As System.Windows.Forms.Label
-    Protected WithEvents btnF7 As ObbeMex.QuavoLix
+    Protected WithEvents btnF7 As ObbeMex.SVButton
     Friend WithEvents Label32 As System.Windows.Forms.Label
-    Protected WithEvents btnF6 As ObbeMex.QuavoLix
+    Protected WithEvents btnF6 As ObbeMex.SVButton
     Friend WithEvents Label33 As System.Windows.Forms.Label
-    Protected WithEvents btnF5 As ObbeMex.QuavoLix
+    Protected WithEvents btnF5 As ObbeMex.SVButton
     Friend WithEvents Label29 As System.Windows.Forms.Label
     Friend WithEvents Label28 As System.Windows.Forms.Label
     Friend WithEvents Label27 As System.Windows.Forms.Label

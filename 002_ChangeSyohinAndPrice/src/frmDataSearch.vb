@@ -2,12 +2,12 @@ Partial Public Class frmDataSearch
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents dtgDaityo As System.Windows.Forms.DataGridView
-    Protected WithEvents btnF12 As ObbeMex.QuavoLix
-    Protected WithEvents btnF9 As ObbeMex.QuavoLix
-    Protected WithEvents btnF4 As ObbeMex.QuavoLix
-    Protected WithEvents btnF3 As ObbeMex.QuavoLix
-    Protected WithEvents btnF2 As ObbeMex.QuavoLix
-    Protected WithEvents btnF1 As ObbeMex.QuavoLix
+    Protected WithEvents btnF12 As ObbeMex.SVButton
+    Protected WithEvents btnF9 As ObbeMex.SVButton
+    Protected WithEvents btnF4 As ObbeMex.SVButton
+    Protected WithEvents btnF3 As ObbeMex.SVButton
+    Protected WithEvents btnF2 As ObbeMex.SVButton
+    Protected WithEvents btnF1 As ObbeMex.SVButton
     Friend WithEvents cboSBunruiName As ObbeMex.SVCombo
     Friend WithEvents cboSupplierName As ObbeMex.SVCombo
     Friend WithEvents cboAssortName As ObbeMex.SVCombo

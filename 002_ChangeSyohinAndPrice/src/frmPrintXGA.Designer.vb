@@ -27,20 +27,20 @@ Partial Class frmPrintXGA
         Me.SvPanel3 = New ObbeMex.SVPanel(Me.components)
         Me.Label6 = New System.Windows.Forms.Label
         Me.Label7 = New System.Windows.Forms.Label
-        Me.btnF3 = New ObbeMex.QuavoLix
-        Me.btnF4 = New ObbeMex.QuavoLix
+        Me.btnF3 = New ObbeMex.SVButton
+        Me.btnF4 = New ObbeMex.SVButton
         Me.Label5 = New System.Windows.Forms.Label
-        Me.btnF5 = New ObbeMex.QuavoLix
+        Me.btnF5 = New ObbeMex.SVButton
         Me.Label4 = New System.Windows.Forms.Label
-        Me.btnF6 = New ObbeMex.QuavoLix
+        Me.btnF6 = New ObbeMex.SVButton
         Me.Label3 = New System.Windows.Forms.Label
-        Me.btnF7 = New ObbeMex.QuavoLix
+        Me.btnF7 = New ObbeMex.SVButton
         Me.Label2 = New System.Windows.Forms.Label
-        Me.btnF8 = New ObbeMex.QuavoLix
+        Me.btnF8 = New ObbeMex.SVButton
         Me.Label1 = New System.Windows.Forms.Label
-        Me.btnF9 = New ObbeMex.QuavoLix
+        Me.btnF9 = New ObbeMex.SVButton
         Me.Label38 = New System.Windows.Forms.Label
-        Me.btnF12 = New ObbeMex.QuavoLix
+        Me.btnF12 = New ObbeMex.SVButton
         Me.Viewer = New DataDynamics.ActiveReports.Viewer.Viewer
         Me.SvPanel3.SuspendLayout()
         Me.SuspendLayout()
@@ -325,19 +325,19 @@ Partial Class frmPrintXGA
     Friend WithEvents SvPanel3 As ObbeMex.SVPanel
     Friend WithEvents Viewer As DataDynamics.ActiveReports.Viewer.Viewer
     Friend WithEvents Label38 As System.Windows.Forms.Label
-    Friend WithEvents btnF12 As ObbeMex.QuavoLix
+    Friend WithEvents btnF12 As ObbeMex.SVButton
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents btnF9 As ObbeMex.QuavoLix
+    Friend WithEvents btnF9 As ObbeMex.SVButton
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents btnF8 As ObbeMex.QuavoLix
+    Friend WithEvents btnF8 As ObbeMex.SVButton
     Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents btnF5 As ObbeMex.QuavoLix
+    Friend WithEvents btnF5 As ObbeMex.SVButton
     Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents btnF6 As ObbeMex.QuavoLix
+    Friend WithEvents btnF6 As ObbeMex.SVButton
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents btnF7 As ObbeMex.QuavoLix
+    Friend WithEvents btnF7 As ObbeMex.SVButton
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents btnF3 As ObbeMex.QuavoLix
-    Friend WithEvents btnF4 As ObbeMex.QuavoLix
+    Friend WithEvents btnF3 As ObbeMex.SVButton
+    Friend WithEvents btnF4 As ObbeMex.SVButton
 End Class

@@ -30,7 +30,7 @@ Public Class FrmExample
         PS_Add("SVCombo", cmb, y)
         PS_Add("SVCheckBox", New SVCheckBox With {.Text = "確認"}, y)
         PS_Add("SVRadioButton", New SVRadioButton With {.Text = "選択"}, y)
-        PS_Add("QuavoLix", New QuavoLix With {.Text = "実行"}, y)
+        PS_Add("SVButton", New SVButton With {.Text = "実行"}, y)
 
         Dim tree As New SVTreeView With {.Name = "tree", .CheckBoxes = True, .Location = New Point(380, 10), .Size = New Size(170, 200)}
         Dim root As TreeNode = tree.Nodes.Add("商品")

@@ -48,7 +48,7 @@ Public Class FocusColourTests
     <InlineData(GetType(SVCombo), True)>
     <InlineData(GetType(SVCheckBox), True)>
     <InlineData(GetType(SVRadioButton), True)>
-    <InlineData(GetType(QuavoLix), False)>
+    <InlineData(GetType(SVButton), False)>
     Public Sub ColoursRestoredOnLeaveAndEnterMovesFocus(ByVal kind As Type, ByVal entersMove As Boolean)
         Dim ctl As Control = CType(Activator.CreateInstance(kind), Control)
         CallByName(ctl, "ActiveBackColor", CallType.Let, Color.Yellow)

@@ -2,7 +2,7 @@
 ''' Button that shows the Active colors while it holds focus and, on Leave, restores the colors it
 ''' had when focus arrived.
 ''' </summary>
-Public Class QuavoLix
+Public Class SVButton
 
     Public Sub New()
         MyBase.New()
@@ -63,7 +63,7 @@ Public Class QuavoLix
     '==========================================================================================
     '   処理概要    :   ボタンのプロパティ変更処理
     '==========================================================================================
-    Private Sub QuavoLix_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
+    Private Sub SVButton_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
 
         '---色を変える---
         '色を今の色に
@@ -80,7 +80,7 @@ Public Class QuavoLix
     '==========================================================================================
     '   処理概要    :   ボタンのプロパティ変更後処理
     '==========================================================================================
-    Private Sub QuavoLix_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
+    Private Sub SVButton_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
 
         ' This restores what Enter captured, so any BackColor or ForeColor assigned in code while
         ' the button has focus is overwritten here.

@@ -1,4 +1,4 @@
-Partial Class QuavoLix
+Partial Class SVButton
     Inherits System.Windows.Forms.Button
 
     'フォームは Dispose をオーバーライドしてコンポーネント一覧をクリーンアップします。
