@@ -87,31 +87,31 @@ namespace DataDynamicsActiveReports.Example
             string name, id;
             ((IVsInstalledProduct)package).OfficialName(out name);
             ((IVsInstalledProduct)package).ProductID(out id);
-            Console.WriteLine("15 package sited: {0} {1}; IPackageService offered to the host: {2}", name, id, services.GetService(typeof(IPackageService)) == package);
+            Console.WriteLine("package sited: {0} {1}; IPackageService offered to the host: {2}", name, id, services.GetService(typeof(IPackageService)) == package);
 
             var designer = OpenDesigner(Path.Combine(ide, "CsReports", "rptSales.rpx"), services);
             ((IPackageService)package).AddHost(designer);
             designer.Activate();
-            Console.WriteLine("17 designer added: fieldsCmd status 0x{0:X}", Status(package, CmdSet, fieldsCmd));
+            Console.WriteLine("designer added: fieldsCmd status 0x{0:X}", Status(package, CmdSet, fieldsCmd));
             Exec(package, fieldsCmd);
             var reportDesigner = (ReportDesigner)designer.GetDesigner(designer.RootComponent);
-            Console.WriteLine("17 fieldsCmd passed to the designer, which lists: {0}", string.Join(", ", reportDesigner.Items.Cast<object>()));
+            Console.WriteLine("fieldsCmd passed to the designer, which lists: {0}", string.Join(", ", reportDesigner.Items.Cast<object>()));
 
-            Console.WriteLine("16 reportCmd status 0x{0:X}", Status(package, CmdSet, reportCmd));
+            Console.WriteLine("reportCmd status 0x{0:X}", Status(package, CmdSet, reportCmd));
             Exec(package, reportCmd);
-            Console.WriteLine("16 Report Explorer shown: reportCmd 0x{0:X}, codeCmd 0x{1:X}", Status(package, CmdSet, reportCmd), Status(package, CmdSet, codeCmd));
+            Console.WriteLine("Report Explorer shown: reportCmd 0x{0:X}, codeCmd 0x{1:X}", Status(package, CmdSet, reportCmd), Status(package, CmdSet, codeCmd));
             Exec(package, codeCmd);
-            Console.WriteLine("16 codeCmd toggled it off: codeCmd 0x{0:X}", Status(package, CmdSet, codeCmd));
+            Console.WriteLine("codeCmd toggled it off: codeCmd 0x{0:X}", Status(package, CmdSet, codeCmd));
             Exec(package, codeCmd);
-            Console.WriteLine("16 codeCmd toggled it on again: codeCmd 0x{0:X}", Status(package, CmdSet, codeCmd));
+            Console.WriteLine("codeCmd toggled it on again: codeCmd 0x{0:X}", Status(package, CmdSet, codeCmd));
 
-            Console.WriteLine("19 xmlSchemaCmd: converting {0}", ide);
+            Console.WriteLine("xmlSchemaCmd: converting {0}", ide);
             services.UI.DialogDelay = hold > 0 ? 1500 : 300;
             Exec(package, xmlSchemaCmd);
             foreach (string file in Directory.GetFiles(ide, "*", SearchOption.AllDirectories).OrderBy(f => f))
                 Console.WriteLine("   {0}", file.Substring(ide.Length + 1));
 
-            Console.WriteLine("20 Convert without the IDE: {0}", nonVS);
+            Console.WriteLine("Convert without the IDE: {0}", nonVS);
             var list = new ArrayList
             {
                 new CSharpReport(Path.Combine(nonVS, "CsReports", "rptSales.rpx"), Path.Combine(nonVS, "CsReports", "rptSales.cs")),

@@ -48,7 +48,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job15_SitingInitializesAndOffersThePackageService()
+    public void SitingInitializesAndOffersThePackageService()
     {
         string name;
         ((IVsInstalledProduct)package).OfficialName(out name);
@@ -57,7 +57,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job16_ReportCmdShowsTheExplorerWithTheReport_CodeCmdToggles()
+    public void ReportCmdShowsTheExplorerWithTheReport_CodeCmdToggles()
     {
         AddDesigner();
         P.Exec(package, P.reportCmd);
@@ -72,7 +72,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job17_DesignerCommandsGoToTheActiveDesigner_DisabledWithoutOne()
+    public void DesignerCommandsGoToTheActiveDesigner_DisabledWithoutOne()
     {
         Assert.Equal(1u, P.Status(package, P.CmdSet, P.fieldsCmd));
         var designer = AddDesigner();
@@ -90,7 +90,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job18_DesignerServices()
+    public void DesignerServices()
     {
         var designer = AddDesigner();
         Service.AddReference(designer, "ActiveReports3", "ActiveReports3.dll");
@@ -108,7 +108,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job19_ConverterInTheIde_RewritesEveryReportAndReportsTheBrokenLayout()
+    public void ConverterInTheIde_RewritesEveryReportAndReportsTheBrokenLayout()
     {
         P.Exec(package, P.xmlSchemaCmd);
         string cs = Text(Cs("rptSales.cs")), vb = Text(Vb("rptClients.vb"));
@@ -123,7 +123,7 @@ public class PackageTests
     }
 
     [Fact]
-    public void Job20_ConvertWithoutTheIde_RewritesInPlace()
+    public void ConvertWithoutTheIde_RewritesInPlace()
     {
         File.WriteAllText(Vb("rptClients.vb"), File.ReadAllText(Vb("rptClients.vb")).Replace("#Region", "    Public ds As System.Data.DataTable = Nothing\r\n#Region"));
         var list = new ArrayList { new CSharpReport(Cs("rptSales.rpx"), Cs("rptSales.cs")), new VBReport(Vb("rptClients.rpx"), Vb("rptClients.vb")) };

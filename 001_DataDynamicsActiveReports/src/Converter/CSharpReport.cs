@@ -240,7 +240,6 @@ namespace DataDynamics.ActiveReports.Converter
             int initReportEndCurly = 0;
 			int ardes = 0;
 
-            //Fix for Issue #409 & #183
            Regex regex = null;
            // This regex stops at the first namespace and class whose base is ActiveReport, either
            // short or qualified. It ignores case and runs in single-line mode, so the class can
@@ -265,7 +264,7 @@ namespace DataDynamics.ActiveReports.Converter
 					ardes = code.IndexOf(AR2, index);
 					if (ardes != -1)
                     {
-                        //Fix for Issue #183 for namespace - for variables not getting replaced
+                        //for namespace - for variables not getting replaced
                         int nextIndex = ardes + AR2.Length;
                         // A '3' right after the match means the name already has the newer suffix,
                         // so it is left alone. This stops a second conversion from changing it
@@ -275,7 +274,7 @@ namespace DataDynamics.ActiveReports.Converter
 
                             sb.Remove(ardes, AR2.Length);
                             sb.Insert(ardes, REPLACE_AR);
-                        } //end of fix for Issue #183 for namespace
+                        }
                    
 
                     }

@@ -201,7 +201,6 @@ namespace DataDynamics.ActiveReports.Converter
 		{
 			int endComponentIndex = 0;
 			int start = -1;
-            //Fix for Issue #409 & #183
             Regex regex = null;
             // Only a Public Class is matched. The singleline mode lets .* span every line up to
             // Inherits.
@@ -221,7 +220,7 @@ namespace DataDynamics.ActiveReports.Converter
                     ardes = code.IndexOf(AR2, start);
 					if (ardes != -1)
                     {
-                        //Fix for Issue #183 for namespace - for variables not getting replaced
+                        //for namespace - for variables not getting replaced
                         int nextIndex = ardes + AR2.Length;
                         // A trailing '3' marks a name that is already converted, so it is skipped
                         // and a rerun makes no change.
@@ -229,20 +228,20 @@ namespace DataDynamics.ActiveReports.Converter
                         {
                             sb.Remove(ardes, AR2.Length);
                             sb.Insert(ardes, REPLACE_AR);
-                        } //end of fix for Issue #183 for namespace
+                        }
                        
                     }
 						
                 }
 				else
                 {
-                    //Fix for Issue #183 for namespace - for variables not getting replaced
+                    //for namespace - for variables not getting replaced
                     int nextPos = ardes + AR1.Length;
                     if (!((code.Length > nextPos) && (code[nextPos] == '3')))
                     {
 
                         sb.Remove(ardes, AR1.Length);
-                        sb.Insert(ardes, REPLACE_AR); //end of fix for Issue #183 for namespace
+                        sb.Insert(ardes, REPLACE_AR);
                     }
                         
                 }
