@@ -2,7 +2,7 @@
 -- ファイル名 ： schema.sql
 -- 機能       ： 002 (商品切替単価変更ツール) のデータベース定義 (PostgreSQL 15)
 -- 備考       ： start.sh が dmc ロールで読み込む (psql -v ON_ERROR_STOP=1)。
---               プログラムの SQL (ジョブ 1～8) が名指すテーブル・列・ビュー・ストアド (ST_*)
+--               プログラムの SQL が名指すテーブル・列・ビュー・ストアド (ST_*)
 --               と、SQL が使う SQL Server / Access の関数・演算子・カタログビューだけを持つ。
 --               名前は引用符なしで書く (PostgreSQL が小文字にするのでプログラムの名前と合う)。
 --               日付は YYYYMMDD / 年月は YYYYMM の整数、ADDDATE / MODDATE は秒単位の日時。

@@ -1,4 +1,4 @@
-' Mono の Windows Forms が .NET と違う振る舞いをする所を、ジョブが頼る範囲だけ補う。
+' Mono の Windows Forms が .NET と違う振る舞いをする所を、プログラムが頼る範囲だけ補う。
 
 ''' <summary>
 ''' .NET では Shown は最初に表示した時だけ起きるが、Mono では表示し直すたびに起きる。

@@ -31,7 +31,7 @@ Public Class FormTests
         Assert.All(lstMsg, Sub(m) Assert.StartsWith("確認メッセージ|", m))
     End Sub
 
-    ''' <summary>DSN 名の取り違えの修正: Access の時は帳票出力画面の F8 (プレビュー) を隠す</summary>
+    ''' <summary>Access の DSN の時は帳票出力画面の F8 (プレビュー) を隠す</summary>
     <Fact>
     Public Sub OutputScreenHidesPreviewKeyOnAccess()
         Dim frm As New frmOutputCSV

@@ -2,7 +2,7 @@ Imports System.Data.Odbc
 Imports System.Globalization
 
 ''' <summary>
-''' ジョブ1～3 をサンプルデータで動かす: 起動とログイン (FrmStart)、メニュー (FrmSelectMenu)、
+''' サンプルデータで動かす: 起動とログイン (FrmStart)、メニュー (FrmSelectMenu)、
 ''' 履歴再作成 (FrmSelectMenu の Button1: TblContractRireki の作り直し)。
 ''' </summary>
 Public Class StartMenuTests
@@ -72,7 +72,7 @@ Public Class StartMenuTests
 #End Region
 
     ''' <summary>
-    ''' ジョブ1: README の起動どおり (プログラムのフォルダで mono、横に SystemInstall.ini と Install\StartLogin.ini)、
+    ''' README の起動どおり (プログラムのフォルダで mono、横に SystemInstall.ini と Install\StartLogin.ini)、
     ''' LOGIN=dmcadmin は DMC For SQLServer に、LOGIN=default は DMC For Access に自動でログインし、
     ''' 販売店名を表題に持つメニューまで進む。
     ''' </summary>
@@ -83,7 +83,7 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
-    ''' ジョブ1～2: 再接続。起動して自動ログインしたメニューで F8 を押すと接続先選択画面が接続の入力欄とともに残り、
+    ''' 再接続。起動して自動ログインしたメニューで F8 を押すと接続先選択画面が接続の入力欄とともに残り、
     ''' メニューは開き直さない。そこで空のユーザーIDの F9 はメッセージ一つで止まり、ユーザーIDを入れた F9 でメニューへ進む。
     ''' (キーはマウスポインタの下のウィンドウへ届く)
     ''' </summary>
@@ -120,7 +120,7 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
-    ''' ジョブ2: メニューは販売店名・モード・ポイント・データ種別を出す。機能を選ばずに F9 は自前のメッセージ、
+    ''' メニューは販売店名・モード・ポイント・データ種別を出す。機能を選ばずに F9 は自前のメッセージ、
     ''' クリックで選んで F9、ダブルクリックで画面が開き、閉じるとメニューへ戻る。F12 は確認の上で終了 (Abort)。
     ''' </summary>
     <Fact>
@@ -158,7 +158,7 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
-    ''' ジョブ3: 履歴再作成 (Access の DSN: DELETE * と #日付# の文)。曜日の本数が無い最初の履歴を持つ契約 4 は
+    ''' 履歴再作成 (Access の DSN: DELETE * と #日付# の文)。曜日の本数が無い最初の履歴を持つ契約 4 は
     ''' 履歴を消して契約から作り直し、履歴の無い契約 5 には行を足し、単価変更の行だけの契約 6 には元の行を足し、
     ''' 後から重なった追加の行 (契約 8) は消す。
     ''' 後では通常契約のどれも 1 から振り直した履歴を持ち、1 番は追加 (ActionID 0)、最後の行が契約と合う。

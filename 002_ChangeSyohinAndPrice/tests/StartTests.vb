@@ -1,4 +1,4 @@
-''' <summary>ジョブ1: 起動とログイン (FrmStart)</summary>
+''' <summary>起動とログイン (FrmStart)</summary>
 Public Class StartTests
 
     ''' <summary>

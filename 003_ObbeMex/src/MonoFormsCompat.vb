@@ -1,4 +1,4 @@
-' Mono の Windows Forms が .NET と違う振る舞いをする所を、ジョブが頼る範囲だけ補う。
+' Mono の Windows Forms が .NET と違う振る舞いをする所を、プログラムが頼る範囲だけ補う。
 
 ''' <summary>
 ''' Enter キーでのフォーカス移動 (Enabled を False にしてすぐ True に戻す) のための補い。

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 10 and 11: active colours on enter, changed colour or restored colours on leave, and
+''' Active colours on enter, changed colour or restored colours on leave, and
 ''' Enter moving the focus on to the next control.
 ''' </summary>
 Public Class FocusColourTests

@@ -1,4 +1,4 @@
-''' <summary>SVTextBox (job 9): 入力形式ごとのキー制限と離脱時の書式、変更色、Enter でのフォーカス移動、全選択</summary>
+''' <summary>SVTextBox: 入力形式ごとのキー制限と離脱時の書式、変更色、Enter でのフォーカス移動、全選択</summary>
 Public Class TextBoxTests
     Private Shared Function PF_Box(ByVal style As SVTextBox.EntryStyle, Optional ByVal decimals As Integer = 0, Optional ByVal zeros As Integer = 0) As SVTextBox
         Return New SVTextBox With {.LimitNumericOnly = style, .DecimalCommaFormat = decimals, .ZeroFormat = zeros}

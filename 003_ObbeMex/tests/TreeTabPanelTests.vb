@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Jobs 12–14: owner-drawn tabs, tree check rules, the kept ChangeBackColorFlg.</summary>
+''' <summary>Owner-drawn tabs, tree check rules, the kept ChangeBackColorFlg.</summary>
 Public Class TreeTabPanelTests
     <Fact>
     Public Sub TabsDrawnInActiveAndNotActiveColours()
