@@ -15,15 +15,15 @@ CREATE EXTENSION IF NOT EXISTS citext;
 -- SQL が使う関数・演算子 (SQL Server / Access の書き方)
 --===========================================================================
 
--- GETDATE() : 現在日時 (Mod_Common.vb GF_Change_SQL_DATE, FrmChangePrice.8.vb)
+-- GETDATE() : 現在日時 (Mod_Common.vb GF_Change_SQL_DATE, FrmChangePrice.StoredProc.vb)
 CREATE FUNCTION getdate() RETURNS timestamp LANGUAGE sql STABLE
     AS $$ SELECT localtimestamp $$;
 
--- IsNull(x, y) : SQL Server (FrmChangePrice.8.vb のストアド)
+-- IsNull(x, y) : SQL Server (FrmChangePrice.StoredProc.vb のストアド)
 CREATE FUNCTION isnull(anycompatible, anycompatible) RETURNS anycompatible
     LANGUAGE sql IMMUTABLE AS $$ SELECT coalesce($1, $2) $$;
 
--- IIF(条件, 真, 偽) : Access / SQL Server (Mod_Common.vb GF_Change_SQL_CASE_Or_IIF, FrmChangePrice.8.vb)
+-- IIF(条件, 真, 偽) : Access / SQL Server (Mod_Common.vb GF_Change_SQL_CASE_Or_IIF, FrmChangePrice.StoredProc.vb)
 CREATE FUNCTION iif(boolean, anycompatible, anycompatible) RETURNS anycompatible
     LANGUAGE sql IMMUTABLE AS $$ SELECT CASE WHEN $1 THEN $2 ELSE $3 END $$;
 
@@ -62,7 +62,7 @@ CREATE OPERATOR & (LEFTARG = text, RIGHTARG = integer, FUNCTION = access_concat)
 
 --===========================================================================
 -- SQL Server のカタログ (Mod_Common.vb GF_CheckTblSystemSetting / GF_ChkExistIniOptionRecord,
--- FrmChangePrice.8.vb PF_ST_ProcedureCheck)。実行時にプログラムが作るテーブルやストアドも見える。
+-- FrmChangePrice.StoredProc.vb PF_ST_ProcedureCheck)。実行時にプログラムが作るテーブルやストアドも見える。
 --   sysobjects : name, id, xtype/type ('U' 表, 'V' ビュー, 'P' ストアド), sysstat (下位4ビット 3 表, 2 ビュー, 4 ストアド)
 --   syscolumns : name, id (=sysobjects.id), colid, xtype/type (型の OID), length
 --===========================================================================
@@ -115,7 +115,7 @@ CREATE TABLE MstShop (
     HanbaitenID integer NOT NULL, Shop_ID integer NOT NULL, Shop_CD varchar(4), Shop_Name varchar(50),
     Shop_BackUpOutputDrive varchar(255), DEL_FLG integer DEFAULT 0,
     PCNAME varchar(50), USERNAME varchar(50), ADDDATE timestamp(0), MODDATE timestamp(0),
-    -- 税・10円未満の端数処理 (clsDaityoLower.3.vb PS_GetTaxDesimal、請求計算)
+    -- 税・10円未満の端数処理 (clsDaityoLower.Billing.vb PS_GetTaxDesimal、請求計算)
     Shop_TaxDesimal integer DEFAULT 0, Shop_Under10YenDesimal integer DEFAULT 0,
     PRIMARY KEY (HanbaitenID, Shop_ID));
 

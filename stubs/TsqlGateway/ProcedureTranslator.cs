@@ -1,7 +1,7 @@
 // Stands in for SQL Server's stored procedures: turns a T-SQL CREATE PROCEDURE (the one that
-// FrmChangePrice.8.vb lines 25-283 sends, Tool_ST_PriceChange_GetContractRirekiNowPrice) into a
+// FrmChangePrice.StoredProc.vb lines 25-283 sends, Tool_ST_PriceChange_GetContractRirekiNowPrice) into a
 // PL/pgSQL function that behaves the same, reached by psqlODBC's {CALL name(?,…)}
-// (FrmChangePrice.6.vb ~430). Handled: parameters (OUTPUT ones become OUT: psqlODBC leaves
+// (FrmChangePrice.Startup.vb ~430). Handled: parameters (OUTPUT ones become OUT: psqlODBC leaves
 // output parameters out of the call and reads them from the result row), DECLARE of
 // variables and cursors, SET, IF/ELSE, WHILE, BEGIN/END, BREAK, CONTINUE, RETURN, OPEN / FETCH
 // NEXT … INTO / CLOSE / DEALLOCATE with @@FETCH_STATUS (a FETCH past the end leaves the

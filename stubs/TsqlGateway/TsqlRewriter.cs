@@ -53,7 +53,7 @@ namespace TsqlGateway
             var sig = toks.Where(t => !t.Trivia).ToList();
             if (sig.Count == 0) return result;
 
-            // CREATE PROCEDURE (FrmChangePrice.8.vb 25-283): the whole batch is one routine.
+            // CREATE PROCEDURE (FrmChangePrice.StoredProc.vb 25-283): the whole batch is one routine.
             if (sig[0].Is("CREATE") && sig.Count > 1 && (sig[1].Is("PROCEDURE") || sig[1].Is("PROC")))
             {
                 try { result.Sql = ProcedureTranslator.Translate(sig); }
@@ -142,7 +142,7 @@ namespace TsqlGateway
             if (s[0].Is("IF")) return IfSelect(st) ?? Join(st);
             if (s[0].Is("DROP") && s.Count > 1 && (s[1].Is("PROCEDURE") || s[1].Is("PROC")))
             {
-                // DROP PROCEDURE x (frmChangePrice.7.vb ~439) before the CREATE PROCEDURE that
+                // DROP PROCEDURE x (FrmChangePrice.DbSetup.vb ~439) before the CREATE PROCEDURE that
                 // ProcedureTranslator turns into a function: DROP ROUTINE drops either kind.
                 List<Tok> l = new List<Tok>(st);
                 Tok kw = s[1];
@@ -203,13 +203,13 @@ namespace TsqlGateway
             {
                 Tok t = l[i];
                 // [bracketed] names to plain unquoted names so PostgreSQL's case folding matches the
-                // unquoted schema (frmChangePrice.7.vb CREATE TABLE [dbo].[WrkTPriceChangeGridView]);
+                // unquoted schema (FrmChangePrice.DbSetup.vb CREATE TABLE [dbo].[WrkTPriceChangeGridView]);
                 // the [dbo]. / dbo. owner prefix is dropped.
                 if (t.Kind == K.Word && t.Is("dbo") && NextSig(l, i) is int d && l[d].IsP("."))
                 {
                     l.RemoveRange(i, d - i + 1); i--; continue;
                 }
-                // ON [PRIMARY] after CREATE TABLE (frmChangePrice.7.vb ~488).
+                // ON [PRIMARY] after CREATE TABLE (FrmChangePrice.DbSetup.vb ~488).
                 if (t.Is("ON") && NextSig(l, i) is int p && l[p].Is("PRIMARY") && l[p].Bracketed)
                 {
                     l.RemoveRange(i, p - i + 1); i--; continue;
@@ -219,7 +219,7 @@ namespace TsqlGateway
                 {
                     l.RemoveAt(st); continue;
                 }
-                // 0xf hex literals (FrmChangePrice.8.vb 297 "sysstat & 0xf"): PostgreSQL 15 reads
+                // 0xf hex literals (FrmChangePrice.StoredProc.vb 297 "sysstat & 0xf"): PostgreSQL 15 reads
                 // 0xf as 0 followed by an alias.
                 if (t.Kind == K.Num && t.Text.StartsWith("0x", StringComparison.OrdinalIgnoreCase))
                 {
@@ -228,8 +228,8 @@ namespace TsqlGateway
                 }
                 // Access #date# literals, should the Access path send them (Mod_Common.vb GF_TypeChangeSQL).
                 if (t.Kind == K.DateLit) { t.Kind = K.Str; t.Text = Quote(t.Text.Trim('#')); continue; }
-                // nvarchar / datetime types (clsPrintReportsMain.vb WrkCSV_List, FrmChangePrice.8.vb,
-                // frmChangePrice.7.vb) and Access text(n) (clsPrintReportsMain.vb, Access path).
+                // nvarchar / datetime types (clsPrintReportsMain.vb WrkCSV_List, FrmChangePrice.StoredProc.vb,
+                // FrmChangePrice.DbSetup.vb) and Access text(n) (clsPrintReportsMain.vb, Access path).
                 if (t.Kind == K.Word && !(PrevSig(l, i) is int pv && l[pv].IsP(".")))
                 {
                     int nx = NextSig(l, i) ?? -1;
@@ -258,7 +258,7 @@ namespace TsqlGateway
 
         /// <summary>
         /// CONVERT(type, x [, style]) to CAST(x AS type) (Mod_Common.vb GF_TypeChangeSQL ~1000,
-        /// GF_GetMaxCDSql ~961, GF_Change_SQL_DATE ~890; FrmChangePrice.8.vb 82). char/varchar without
+        /// GF_GetMaxCDSql ~961, GF_Change_SQL_DATE ~890; FrmChangePrice.StoredProc.vb 82). char/varchar without
         /// a length are 30 long, as in T-SQL; date styles 111/112/120/108 become to_char formats.
         /// </summary>
         private static void Convert(List<Tok> l)
@@ -299,7 +299,7 @@ namespace TsqlGateway
         }
 
         /// <summary>
-        /// SELECT TOP n / Top(n) (FrmChangeSyohin.6.vb 63/65) to LIMIT n at the end of that SELECT
+        /// SELECT TOP n / Top(n) (FrmChangeSyohin.NewContract.vb 63/65) to LIMIT n at the end of that SELECT
         /// (the statement's end, or the parenthesis that closes its subquery).
         /// </summary>
         private static void Top(List<Tok> l)
