@@ -577,12 +577,12 @@ Partial Public Class FrmChangePrice
         Dim strCaption As String = ""   '
         Dim strVersion As String = ""   '
         Dim arrFiles As New System.Collections.ArrayList()  'Loginファイル配列
-        Dim strinstassy = ""
+        Dim strInstallPath = ""
         ' Startup needs both the ini file and a non-empty installation folder; either one missing
         ' ends the program.
         If GF_ToolChkExistIniFile() = True Then
-            strinstassy = GF_ToolGet_Option_Setting()
-            If strinstassy = "" Then
+            strInstallPath = GF_ToolGet_Option_Setting()
+            If strInstallPath = "" Then
                 GS_OkOnlyExclamationMSG("宅配システムのインストール先フォルダが不明な為、" & vbCrLf & _
                                         "起動出来ません。" & vbCrLf & _
                                         "(宅配システムインストールフォルダパス設定エラー)" & vbCrLf & _
@@ -604,7 +604,7 @@ Partial Public Class FrmChangePrice
             End
         End If
         '起動ファイルの取得
-        GetAllFiles(strinstassy, "StartLogin.ini", arrFiles)
+        GetAllFiles(strInstallPath, "StartLogin.ini", arrFiles)
         ' Only the first StartLogin.ini found is read.
         If arrFiles.Count > 0 Then
             'Loginファイルが存在する場合

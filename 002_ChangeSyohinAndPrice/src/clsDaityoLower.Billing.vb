@@ -208,7 +208,7 @@ Partial Public Class clsDaityoLower
 		
 		WW_usrCalcInfo.decZenkuri = p_decMisyukin
 		WW_usrCalcInfo.intZenkuriKbn = intZenkuriKbn '1.0.5ユーザーの前売り処理参照
-		WW_usrCalcInfo.intGalvabexSeikyuKbn = intMaijiSeikyuKbn
+		WW_usrCalcInfo.intMeijiSeikyuKbn = intMaijiSeikyuKbn
 		WW_usrCalcInfo.intSeikyuKbn = PS_GetSeikyuKBN(p_intCollectKindID, p_intShopID)
 		WW_usrCalcInfo.intClientTaxKbn = intClientTaxKbn
 		

@@ -214,7 +214,7 @@ Partial Public Class clsDaityoLower
         Dim intC As Integer
         Dim intD As Integer
         Dim intA As Integer
-        Dim KDS As usrContract = New usrContract
+        Dim usrSwap As usrContract = New usrContract
 
         intA = 0
 
@@ -224,9 +224,9 @@ Partial Public Class clsDaityoLower
         For intC = 0 To clsContract.DataCount - 1
             For intD = 0 To p_intDataCnt - 1
                 If clsContract.ContractID(intC) = p_usrContract(intD).intContractID Then
-                    KDS = p_usrContract(intA)
+                    usrSwap = p_usrContract(intA)
                     p_usrContract(intA) = p_usrContract(intD)
-                    p_usrContract(intD) = KDS
+                    p_usrContract(intD) = usrSwap
                     intA = intA + 1
                     Exit For
                 End If

@@ -143,7 +143,7 @@ Partial Public Class frmDataSearch
     Private Sub PS_Set_CmbSyohinTax()
 
         Dim strSQL As String = ""
-        Dim Acccmm As New clsDB
+        Dim objClsDB As New clsDB
 
         strSQL = "SELECT MstSubNo, Note FROM MstCommon "
         strSQL &= "WHERE HanbaitenID = " & gintHanbaitenId
@@ -151,8 +151,8 @@ Partial Public Class frmDataSearch
         strSQL &= " AND DEL_FLG = " & 0
 
         ' The combo shows Note and keeps MstSubNo as its value.
-        Acccmm.GS_SetDataCombo(strSQL, "Note", "MstSubNo", True, cmbTaxKubun, True)
-        Acccmm = Nothing
+        objClsDB.GS_SetDataCombo(strSQL, "Note", "MstSubNo", True, cmbTaxKubun, True)
+        objClsDB = Nothing
 
         ' The label and combo are shown only after the list is filled.
         lblTaxKubun.Visible = True
@@ -200,7 +200,7 @@ Partial Public Class frmDataSearch
     '****************************************************************
     Private Sub PS_Set_CmbHaitatuCourse()
 
-        Dim Acccmm As New clsDB
+        Dim objClsDB As New clsDB
         Dim strSQL As String = ""
 
         '曜日テーブル読込
@@ -231,8 +231,8 @@ Partial Public Class frmDataSearch
         ' name.
         strSQL &= " GROUP BY Course_Kubun,Course_NameDay"
 
-        Acccmm.GS_SetDataCombo(strSQL, COLUMN_D_COURSE_DAYNAME, "Course_Kubun", False, cboYobi, True)
-        Acccmm = Nothing
+        objClsDB.GS_SetDataCombo(strSQL, COLUMN_D_COURSE_DAYNAME, "Course_Kubun", False, cboYobi, True)
+        objClsDB = Nothing
 
         ' The staff list is filled with the same shop ID as the course list, taken when this runs.
         Call GF_Get_MstInfoWithCD(enuMstName.MST_EMPLOYEE, cboStaff, pintShopID, True, 0)
@@ -332,7 +332,7 @@ Partial Public Class frmDataSearch
     '****************************************************************
     Private Sub PS_SetShopInfoToCombo()
 
-        Dim Accsql As New clsDB
+        Dim objDB As New clsDB
         Dim rstData As New DataTable
         Dim strSQL As String = ""
         Dim tmpRow As DataRow
@@ -344,14 +344,14 @@ Partial Public Class frmDataSearch
 
         Try
             '酒屋マスタ読込
-            If Accsql.GF_DBOpen() = False Then
+            If objDB.GF_DBOpen() = False Then
                 ' On open or query failure the combo stays unbound. Finally still closes the
                 ' connection.
                 Exit Sub
             End If
 
             '抽出実行
-            If Accsql.GF_DBAdapter(strSQL, rstData) = False Then
+            If objDB.GF_DBAdapter(strSQL, rstData) = False Then
                 Exit Sub
             End If
 
@@ -380,7 +380,7 @@ Partial Public Class frmDataSearch
             Exit Sub
         Finally
             'DBクローズ
-            Accsql.GS_DBClose()
+            objDB.GS_DBClose()
             ' Clearing the local reference does not unbind the table, because the combo keeps its
             ' own reference as DataSource.
             rstData = Nothing

@@ -25,7 +25,7 @@ Public Class seikyu_cmn
         ''' <summary>
         ''' 請求区分（月請求 or 完了時請求）
         ''' </summary>
-        Dim intGalvabexSeikyuKbn As Integer
+        Dim intMeijiSeikyuKbn As Integer
         ''' <summary>
         ''' 請求区分
         ''' </summary>
@@ -151,11 +151,11 @@ Public Class seikyu_cmn
         Dim StartTime = Now         '開始時間
         Dim clsKozaInfo As clsKozaManage
         Dim blnRetMsg As Boolean
-        Dim intGalvabexFurikaeDate As Integer
+        Dim intMeijiFurikaeDate As Integer
         Dim strSeikyuYM As String = ""
 
         clsKozaInfo = New clsKozaManage()
-        intGalvabexFurikaeDate = 0
+        intMeijiFurikaeDate = 0
         GFBln_Calc = False
 
         '****************
@@ -228,12 +228,12 @@ Public Class seikyu_cmn
 
                 ' Method "2" takes its date from the calendar; if that lookup fails,
                 ' intFurikaeDate keeps the value the caller passed in.
-                blnRetMsg = clsKozaInfo.GetMeijiKozaFurikaeDate(sttValue.intGalvabexSeikyuKbn, _
+                blnRetMsg = clsKozaInfo.GetMeijiKozaFurikaeDate(sttValue.intMeijiSeikyuKbn, _
                                                                 strSeikyuYM, _
-                                                                intGalvabexFurikaeDate, _
+                                                                intMeijiFurikaeDate, _
                                                                 sttValue.intShopID)
                 If blnRetMsg Then
-                    sttValue.intFurikaeDate = intGalvabexFurikaeDate
+                    sttValue.intFurikaeDate = intMeijiFurikaeDate
                 End If
 
                 '信販の場合
