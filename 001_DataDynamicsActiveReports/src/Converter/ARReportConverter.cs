@@ -124,7 +124,7 @@ namespace DataDynamics.ActiveReports.Converter
 					Properties properties = current.Properties;
 					if (properties != null)
 					{                
-                        string fileName = current.FileNames[0] as String;
+                        string fileName = current.FileNames[0];
                         // Items of these two kinds are recursed into so that report files nested
                         // below them are also found. The item itself still goes through the
                         // file-name check below.
@@ -141,10 +141,10 @@ namespace DataDynamics.ActiveReports.Converter
                             if(current.ContainingProject != null && current.ContainingProject.Kind.ToUpper().CompareTo("{E24C65DC-7377-472B-9ABA-BC803B73C61A}") == 0 ) 
                             {
                                 // Web site project --> find codebehind file
-                                ProjectItem lang =  null;
+                                ProjectItem codeBehindItem =  null;
                                 foreach(ProjectItem pi in projectItems)
                                 {
-                                    String name = (string) pi.FileNames[0]; 
+                                    String name = pi.FileNames[0]; 
 
                                     // A sibling counts as the code-behind file when its name
                                     // starts with the report's file name and is longer, e.g.
@@ -152,11 +152,11 @@ namespace DataDynamics.ActiveReports.Converter
                                     // wins.
                                     if( pi != null && pi != current && name != fileName && name.StartsWith(fileName) )
                                     {
-                                        lang = pi;
+                                        codeBehindItem = pi;
                                         break;
                                     }
                                 }
-                                rpxFileList.Add(Report.GetReport(fileName, current, lang, this.version, svc, this.uiService));
+                                rpxFileList.Add(Report.GetReport(fileName, current, codeBehindItem, this.version, svc, this.uiService));
                             }
                             else
                             {                                
@@ -359,7 +359,7 @@ namespace DataDynamics.ActiveReports.Converter
 
 			if (webConfigItem != null)
 			{
-				webConfigFileName = webConfigItem.FileNames[0] as string;
+				webConfigFileName = webConfigItem.FileNames[0];
 				assemblyVersion = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString();
 			}
 			
@@ -386,10 +386,10 @@ namespace DataDynamics.ActiveReports.Converter
 				nsManager = new XmlNamespaceManager(webConfig.NameTable);
 				nsManager.AddNamespace("bs", ns);
 			}
-			// dllnamesV1, dllnamesV2 and present are parallel arrays of eleven entries each. Index
+			// dllnamesV3, dllnamesV2 and present are parallel arrays of eleven entries each. Index
 			// i in one array refers to the same assembly in the others, so they must grow or
 			// shrink together.
-			string[] dllnamesV1 = { 
+			string[] dllnamesV3 = { 
 				"ActiveReports3", 
 				"ActiveReports.Viewer3",
 				"ActiveReports.Design3",
@@ -422,7 +422,7 @@ namespace DataDynamics.ActiveReports.Converter
 			if (refNode != null)
 			{
 				int i;
-				int length = dllnamesV1.Length;
+				int length = dllnamesV3.Length;
 				bool[] present = {false, false, false, false, false, false, false, false, false, false,false};
 				XmlNodeList assemblies = refNode.ChildNodes;
 
@@ -437,10 +437,10 @@ namespace DataDynamics.ActiveReports.Converter
 							{
                                 // Project has ActiveReports 2.0 references
                                 // Update them to Version 3.0 ReportReferences 
-                                if (assemblyAttrib.Value.StartsWith(String.Format("{0},",dllnamesV1[i])) || assemblyAttrib.Value.StartsWith(String.Format("{0},",dllnamesV2[i])))
+                                if (assemblyAttrib.Value.StartsWith(String.Format("{0},",dllnamesV3[i])) || assemblyAttrib.Value.StartsWith(String.Format("{0},",dllnamesV2[i])))
                                 {
                                     present[i] = true;
-                                    string value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF",dllnamesV1[i],assemblyVersion); 
+                                    string value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF",dllnamesV3[i],assemblyVersion); 
                                     
                                     if (assemblyAttrib.Value != value )
                                     { 
@@ -469,7 +469,7 @@ namespace DataDynamics.ActiveReports.Converter
                        
                         //Updating the version of the added references as well to 3.0
                         XmlAttribute attribute = webConfig.CreateAttribute(string.Empty, "assembly", string.Empty);
-                        attribute.Value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF", dllnamesV1[i], assemblyVersion);
+                        attribute.Value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF", dllnamesV3[i], assemblyVersion);
 						add.Attributes.Append(attribute);
 					}
 				}
@@ -490,7 +490,7 @@ namespace DataDynamics.ActiveReports.Converter
 					// When there is no assemblies element at all, one is created and all eleven V1
 					// assemblies are added to it.
 					XmlElement assemblies = webConfig.CreateElement(string.Empty, "assemblies", ns);
-                    int length = dllnamesV1.Length;  
+                    int length = dllnamesV3.Length;  
 					refNode.AppendChild(assemblies);
 					for (int i=0;i < length;i++)
 					{
@@ -498,7 +498,7 @@ namespace DataDynamics.ActiveReports.Converter
 						XmlElement add = webConfig.CreateElement(string.Empty, "add", ns);
 						assemblies.AppendChild(add);
 						XmlAttribute attribute = webConfig.CreateAttribute(string.Empty, "assembly", string.Empty);
-                        attribute.Value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF", dllnamesV1[i], assemblyVersion);
+                        attribute.Value = String.Format("{0},Version={1},Culture=neutral,PublicKeyToken=CC4967777C49A3FF", dllnamesV3[i], assemblyVersion);
 						add.Attributes.Append(attribute);
 					}
 

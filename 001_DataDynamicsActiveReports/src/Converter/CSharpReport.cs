@@ -37,8 +37,8 @@ namespace DataDynamics.ActiveReports.Converter
 		private const string RESOURCE_CS = "new System.Resources.ResourceManager(typeof("; 
 		private const string RESOURCE_CS_2005 = "new System.ComponentModel.ComponentResourceManager(typeof("; 
 		private const string COLON = ":";
-		private const char startParan = '{';
-		private const char endParan = '}';
+		private const char openBrace = '{';
+		private const char closeBrace = '}';
 
 		#endregion
 
@@ -238,7 +238,7 @@ namespace DataDynamics.ActiveReports.Converter
 			int initReportLen = 0;
             int initReportStartCurly = 0;
             int initReportEndCurly = 0;
-			int ardes = 0;
+			int baseClassIndex = 0;
 
            Regex regex = null;
            // This regex stops at the first namespace and class whose base is ActiveReport, either
@@ -257,23 +257,23 @@ namespace DataDynamics.ActiveReports.Converter
 
 			if (index != -1)
 			{
-				ardes = code.IndexOf(AR1, index);
+				baseClassIndex = code.IndexOf(AR1, index);
 
-				if (ardes == -1)
+				if (baseClassIndex == -1)
 				{
-					ardes = code.IndexOf(AR2, index);
-					if (ardes != -1)
+					baseClassIndex = code.IndexOf(AR2, index);
+					if (baseClassIndex != -1)
                     {
                         //for namespace - for variables not getting replaced
-                        int nextIndex = ardes + AR2.Length;
+                        int nextIndex = baseClassIndex + AR2.Length;
                         // A '3' right after the match means the name already has the newer suffix,
                         // so it is left alone. This stops a second conversion from changing it
                         // twice.
                         if (!(code.Length > nextIndex && code[nextIndex] == '3'))
                         {
 
-                            sb.Remove(ardes, AR2.Length);
-                            sb.Insert(ardes, REPLACE_AR);
+                            sb.Remove(baseClassIndex, AR2.Length);
+                            sb.Insert(baseClassIndex, REPLACE_AR);
                         }
                    
 
@@ -283,11 +283,11 @@ namespace DataDynamics.ActiveReports.Converter
 				}
 				else
 				{
-                    int nextPos = ardes + AR1.Length;
+                    int nextPos = baseClassIndex + AR1.Length;
                     if (!((code.Length > nextPos) && (code[nextPos] == '3')))
                     {
-                        sb.Remove(ardes, AR1.Length);
-                        sb.Insert(ardes, REPLACE_AR);
+                        sb.Remove(baseClassIndex, AR1.Length);
+                        sb.Insert(baseClassIndex, REPLACE_AR);
                     }
                     
 				}
@@ -322,11 +322,11 @@ namespace DataDynamics.ActiveReports.Converter
 			{
 				// The body is taken from the first '{' to the first '}' that follows. If the body
 				// holds any nested braces, it is cut at the inner closing brace.
-				initReportStartCurly = code.IndexOf(startParan, initReportStartCurly);
+				initReportStartCurly = code.IndexOf(openBrace, initReportStartCurly);
             }
 			if( initReportStartCurly != -1)
 			{
-				initReportEndCurly = code.IndexOf(endParan, initReportStartCurly);
+				initReportEndCurly = code.IndexOf(closeBrace, initReportStartCurly);
 			}
 			// When no body is found, both indices stay at -1 or 0, the guard below rejects them,
 			// and oldText stays empty.
@@ -384,7 +384,7 @@ namespace DataDynamics.ActiveReports.Converter
 			string newText=string.Empty;
 
 			int index = 0;
-			int parenIndex = 0;
+			int semicolonIndex = 0;
 
             if(version == "8.0")
             {
@@ -401,21 +401,21 @@ namespace DataDynamics.ActiveReports.Converter
 
 			// The old call is replaced up to the first ';' after it. For example, "new
 			// ...ResourceManager(typeof(Old));" becomes "new ...ResourceManager(typeof(New));".
-			parenIndex = code.IndexOf(";", index);
-			if (parenIndex== -1)
+			semicolonIndex = code.IndexOf(";", index);
+			if (semicolonIndex== -1)
 				return code;
-			if (index == -1 && parenIndex == -1)
+			if (index == -1 && semicolonIndex == -1)
 				return code;
 
             if(version == "8.0" )
             {
 				newText = RESOURCE_CS_2005 + className + "));";
-				oldText = code.Substring(index, parenIndex - index + 1);
+				oldText = code.Substring(index, semicolonIndex - index + 1);
             }
             else
             {
                 newText = RESOURCE_CS + className +"));";
-                oldText = code.Substring(index, parenIndex - index + 1);
+                oldText = code.Substring(index, semicolonIndex - index + 1);
             }
 
 			if (oldText != string.Empty && oldText != null)
@@ -454,7 +454,7 @@ namespace DataDynamics.ActiveReports.Converter
 		{
 			int intializeComponentStart = text.IndexOf(INITIALIZECOMPONENT_CSHARP) ;
 			if (intializeComponentStart != -1)
-				intializeComponentStart = text.IndexOf(startParan, intializeComponentStart);
+				intializeComponentStart = text.IndexOf(openBrace, intializeComponentStart);
 
 			int intializeComponentEnd = -1;
 			if (intializeComponentStart != -1)

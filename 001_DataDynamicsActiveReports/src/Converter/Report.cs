@@ -294,10 +294,10 @@ namespace DataDynamics.ActiveReports.Converter
 					}
 				}
 			
-				string endInitComp = FindClassName(code);
-				if(endInitComp != string.Empty)
+				string className = FindClassName(code);
+				if(className != string.Empty)
 				{
-					code = ReplaceClassName(code, endInitComp);
+					code = ReplaceClassName(code, className);
 				}
 			}
 
@@ -436,10 +436,10 @@ namespace DataDynamics.ActiveReports.Converter
 					}
 				}
 
-				string endInitComp = FindClassName(codeText);
-				if(endInitComp != string.Empty)
+				string className = FindClassName(codeText);
+				if(className != string.Empty)
 				{
-					codeText = ReplaceClassName(codeText, endInitComp);
+					codeText = ReplaceClassName(codeText, className);
 				}
 
 				//now write the new code file
@@ -471,10 +471,9 @@ namespace DataDynamics.ActiveReports.Converter
 				return string.Empty;
 
 			byte[] bytes = mms.ToArray();
-			int length = bytes.Length;
 
 			// An empty buffer means there is nothing to write, so no file is created.
-			if (length == 0)
+			if (bytes.Length == 0)
 			{
 				return string.Empty;
 			}

@@ -9,12 +9,11 @@ namespace DataDynamics.ActiveReports.Converter
 
 		internal string GetNonNull()
 		{
-			int c = Count;
 			object o;
 			object[] os = ToArray();
 			// ToArray lists the top of the stack first, so this walks from the oldest entry upward
 			// and returns the first non-empty string, or an empty string if none.
-			for (int i = c - 1; i >= 0; i--)
+			for (int i = Count - 1; i >= 0; i--)
 			{
 				o = os[i];
 				if (o != null && o is string && ((string)o).Length > 0)

@@ -214,20 +214,20 @@ namespace DataDynamics.ActiveReports.Converter
 			
 			if (start != -1)
 			{
-				int ardes = code.IndexOf(AR1, start);
-				if (ardes == -1)
+				int baseClassIndex = code.IndexOf(AR1, start);
+				if (baseClassIndex == -1)
                 {
-                    ardes = code.IndexOf(AR2, start);
-					if (ardes != -1)
+                    baseClassIndex = code.IndexOf(AR2, start);
+					if (baseClassIndex != -1)
                     {
                         //for namespace - for variables not getting replaced
-                        int nextIndex = ardes + AR2.Length;
+                        int nextIndex = baseClassIndex + AR2.Length;
                         // A trailing '3' marks a name that is already converted, so it is skipped
                         // and a rerun makes no change.
                         if (!(code.Length > nextIndex && code[nextIndex] == '3'))
                         {
-                            sb.Remove(ardes, AR2.Length);
-                            sb.Insert(ardes, REPLACE_AR);
+                            sb.Remove(baseClassIndex, AR2.Length);
+                            sb.Insert(baseClassIndex, REPLACE_AR);
                         }
                        
                     }
@@ -236,12 +236,12 @@ namespace DataDynamics.ActiveReports.Converter
 				else
                 {
                     //for namespace - for variables not getting replaced
-                    int nextPos = ardes + AR1.Length;
+                    int nextPos = baseClassIndex + AR1.Length;
                     if (!((code.Length > nextPos) && (code[nextPos] == '3')))
                     {
 
-                        sb.Remove(ardes, AR1.Length);
-                        sb.Insert(ardes, REPLACE_AR);
+                        sb.Remove(baseClassIndex, AR1.Length);
+                        sb.Insert(baseClassIndex, REPLACE_AR);
                     }
                         
                 }
@@ -268,24 +268,24 @@ namespace DataDynamics.ActiveReports.Converter
 			}
 
 			// Get old InitializeReport() code
-            int restOfCode = code.IndexOf(INITIALIZEREPORT_VB1);
-            if (restOfCode == -1)
+            int initReportStart = code.IndexOf(INITIALIZEREPORT_VB1);
+            if (initReportStart == -1)
             {
-                restOfCode = code.IndexOf(INITIALIZEREPORT_VB2);
+                initReportStart = code.IndexOf(INITIALIZEREPORT_VB2);
             }
-            if (restOfCode != -1)
+            if (initReportStart != -1)
             {
                 // The body ends at the first End Sub after the declaration. The span runs from the
                 // Sub line itself up to, but not including, End Sub, so replaceText has to supply
                 // the declaration again.
-                endComponentIndex = code.IndexOf(ENDCOMPONENT_VB, restOfCode);
+                endComponentIndex = code.IndexOf(ENDCOMPONENT_VB, initReportStart);
             }
-			int initReportLen = endComponentIndex - restOfCode  ;
+			int initReportLen = endComponentIndex - initReportStart  ;
 			string oldText = string.Empty;
-			if (restOfCode != -1 && endComponentIndex != -1 && endComponentIndex > restOfCode)
+			if (initReportStart != -1 && endComponentIndex != -1 && endComponentIndex > initReportStart)
 			{
 				// initReportLen should not include the \r\n 
-				oldText = code.Substring(restOfCode, initReportLen) ; 
+				oldText = code.Substring(initReportStart, initReportLen) ; 
 			}
 			
 
@@ -354,7 +354,7 @@ namespace DataDynamics.ActiveReports.Converter
 			// The text is replaced up to the first ')' after the call start, which closes
 			// GetType(Old). The second search starts at that same ')' and so returns the same
 			// index.
-			parenIndex = parenIndex = code.IndexOf(')', index);
+			parenIndex = code.IndexOf(')', index);
 			if (parenIndex == -1)
 				return code;
 			parenIndex = code.IndexOf(')', parenIndex);

@@ -143,13 +143,13 @@ namespace DataDynamics.ActiveReports.Package
             if (guidPersistenceSlot == GuidList.guidToolWindowPersistance)
             {
                 reportExplorer = new ReportExplorer();
-                int[] mk = new int[1];
+                int[] defaultPosition = new int[1];
                 Guid riid = Guid.Empty;
                 IVsUIShell uiShell = this.GetService(typeof(SVsUIShell)) as IVsUIShell;
                 // Create the toolwindow
                 int hr = uiShell.CreateToolWindow((uint)__VSCREATETOOLWIN.CTW_fInitNew,
-                    (uint)0, reportExplorer, ref riid, ref guidPersistenceSlot, ref riid, null,
-                    Globals.GetString("ReportExplorerCaption", "Report Explorer"), mk, out windowFrame);
+                    0, reportExplorer, ref riid, ref guidPersistenceSlot, ref riid, null,
+                    Globals.GetString("ReportExplorerCaption", "Report Explorer"), defaultPosition, out windowFrame);
                 if (NativeMethods.Failed(hr))
                 {
                     return hr;
@@ -404,7 +404,7 @@ namespace DataDynamics.ActiveReports.Package
                         ShowToolWindow();
                     }
                     break;
-                    case ((int)ARVsPackageCmdSet.xmlSchemaCmd):
+                    case ((uint)ARVsPackageCmdSet.xmlSchemaCmd):
                     {
                         EnvDTE.DTE application = this.GetService(typeof(DTE)) as DTE;
                             if (application == null) break;
@@ -444,7 +444,7 @@ namespace DataDynamics.ActiveReports.Package
 
         #endregion
 
-        #region ISplashProvider
+        #region IVsInstalledProduct
 
         public int IdBmpSplash(out uint pIdBmp)
         {
@@ -453,10 +453,6 @@ namespace DataDynamics.ActiveReports.Package
             pIdBmp = 402;
             return VSConstants.S_OK;
         }
-
-        #endregion
-
-        #region IVsInstalledProduct
 
         public int ProductDetails(out string pbstrProductDetails)
         {
@@ -840,7 +836,7 @@ namespace DataDynamics.ActiveReports.Package
 
             if (webConfigFile != null)
             {
-                fileName = (string)webConfigFile.get_FileNames(0);
+                fileName = webConfigFile.get_FileNames(0);
 
                 // The version written to the file comes from the named assembly when it can be
                 // loaded, and from this package's own assembly otherwise.
