@@ -40,7 +40,7 @@ namespace DataDynamicsActiveReports.Example
         int IOleServiceProvider.QueryService(ref Guid guidService, ref Guid riid, out IntPtr ppvObject)
         {
             ppvObject = IntPtr.Zero;
-            return unchecked((int)0x80004002);
+            return Microsoft.VisualStudio.VSConstants.E_NOINTERFACE;
         }
     }
 
@@ -99,7 +99,7 @@ namespace DataDynamicsActiveReports.Example
         public int Hide() { if (Form != null) Form.Hide(); return 0; }
         public int IsVisible() { return Form != null && Form.Visible ? 0 : 1; }
         public int SetProperty(int propid, object var) { Properties[propid] = var; return 0; }
-        public int GetProperty(int propid, out object pvar) { return Properties.TryGetValue(propid, out pvar) ? 0 : unchecked((int)0x80004005); }
+        public int GetProperty(int propid, out object pvar) { return Properties.TryGetValue(propid, out pvar) ? 0 : Microsoft.VisualStudio.VSConstants.E_FAIL; }
         public int CloseFrame(uint grfSaveOptions) { pane.ClosePane(); if (Form != null) Form.Dispose(); Form = null; return 0; }
     }
 

@@ -210,9 +210,9 @@ public class PackageTests
         var cmds = new[] { new Microsoft.VisualStudio.OLE.Interop.OLECMD { cmdID = 0x710 } };
         Guid group = P.CmdSet;
         var target = (Microsoft.VisualStudio.OLE.Interop.IOleCommandTarget)package;
-        Assert.Equal(unchecked((int)0x80040100), target.QueryStatus(ref group, 1, cmds, IntPtr.Zero));
-        Assert.Equal(unchecked((int)0x80040104), target.QueryStatus(ref other, 1, cmds, IntPtr.Zero));
-        Assert.Equal(3u, P.Status(package, std97, 15));
+        Assert.Equal(Microsoft.VisualStudio.VSIP.NativeMethods.OLECMDERR_E_NOTSUPPORTED, target.QueryStatus(ref group, 1, cmds, IntPtr.Zero));
+        Assert.Equal(Microsoft.VisualStudio.VSIP.NativeMethods.OLECMDERR_E_UNKNOWNGROUP, target.QueryStatus(ref other, 1, cmds, IntPtr.Zero));
+        Assert.Equal(3u, P.Status(package, std97, (uint)Microsoft.VisualStudio.VSConstants.VSStd97CmdID.Copy));
         Assert.Equal(3u, P.Status(package, P.CmdSet, P.reportCmd));
         P.Exec(package, P.reportCmd);
         Assert.Equal(1u, P.Status(package, P.CmdSet, P.reportCmd));
