@@ -116,7 +116,7 @@ namespace TsqlGateway
             if (t.Is("DECLARE"))
             {
                 _i++;
-                if (_t[_i].Kind == K.Word && !_t[_i].Text.StartsWith("@") && _i + 1 < _t.Count && _t[_i + 1].Is("CURSOR"))
+                if (_t[_i].Kind == TokenKind.Word && !_t[_i].Text.StartsWith("@") && _i + 1 < _t.Count && _t[_i + 1].Is("CURSOR"))
                 {
                     string cur = Take().Text.ToLowerInvariant();
                     while (!At("FOR")) _i++;
@@ -261,7 +261,7 @@ namespace TsqlGateway
                 if (depth == 0 && r.Count > 0)
                 {
                     if (t.IsP(";")) { _i++; break; }
-                    string w = t.Kind == K.Word ? t.Text.ToUpperInvariant() : null;
+                    string w = t.Kind == TokenKind.Word ? t.Text.ToUpperInvariant() : null;
                     string prev = r[r.Count - 1].Text.ToUpperInvariant();
                     bool inUnion = prev == "UNION" || prev == "ALL" || prev == "EXCEPT" || prev == "INTERSECT";
                     if (w == "CASE") cases++;
@@ -296,7 +296,7 @@ namespace TsqlGateway
                     if (t.IsP(";") || (stopAtComma && t.IsP(","))) break;
                     if (t.Is("CASE")) cases++;
                     else if (t.Is("END") && cases > 0) cases--;
-                    else if (r.Count > 0 && t.Kind == K.Word && StatementStart.Contains(t.Text) && !(t.Is("ELSE") && cases > 0)) break;
+                    else if (r.Count > 0 && t.Kind == TokenKind.Word && StatementStart.Contains(t.Text) && !(t.Is("ELSE") && cases > 0)) break;
                 }
                 if (t.IsP("(")) depth++;
                 else if (t.IsP(")")) depth--;
@@ -314,15 +314,15 @@ namespace TsqlGateway
             foreach (Tok src in toks)
             {
                 var t = new Tok(src.Kind, src.Text) { Bracketed = src.Bracketed };
-                if (t.Kind == K.Word && t.Text.StartsWith("@")) t = new Tok(K.QIdent, VarName(t.Text));
-                else if (t.Kind == K.Word && t.Text.StartsWith("#")) t = new Tok(K.QIdent, TempName(t.Text));
-                else if (t.Kind == K.Str)
+                if (t.Kind == TokenKind.Word && t.Text.StartsWith("@")) t = new Tok(TokenKind.QIdent, VarName(t.Text));
+                else if (t.Kind == TokenKind.Word && t.Text.StartsWith("#")) t = new Tok(TokenKind.QIdent, TempName(t.Text));
+                else if (t.Kind == TokenKind.Str)
                 {
                     // SQL built as text for sp_executesql names the procedure's #temp tables too
                     foreach (string tmp in _temps)
                         t.Text = ReplaceWord(t.Text, tmp, TempName(tmp));
                 }
-                if (l.Count > 0) l.Add(new Tok(K.Space, " "));
+                if (l.Count > 0) l.Add(new Tok(TokenKind.Space, " "));
                 l.Add(t);
             }
             TsqlRewriter.ApplyCommon(l);

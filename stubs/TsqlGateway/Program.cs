@@ -60,7 +60,7 @@ namespace TsqlGateway
     {
         private const int SslRequest = 80877103, GssEncRequest = 80877104;
         private readonly TcpClient _client;
-        private NetworkStream _cs, _ss;
+        private NetworkStream _clientStream, _serverStream;
         private readonly object _clientWrite = new object();
         private byte _txStatus = (byte)'I';
         private string _user = "", _database = "";
@@ -73,21 +73,21 @@ namespace TsqlGateway
             try
             {
                 _client.NoDelay = true; // each message goes out in pieces (type, length, body): no waiting for ACKs
-                _cs = _client.GetStream();
+                _clientStream = _client.GetStream();
                 byte[] startup;
                 while (true)
                 {
-                    startup = ReadStartup(_cs);
+                    startup = ReadStartup(_clientStream);
                     if (startup == null) return;
                     int code = BE32(startup, 4);
                     if (code != SslRequest && code != GssEncRequest) break;
-                    _cs.WriteByte((byte)'N'); // no SSL / GSS encryption here
+                    _clientStream.WriteByte((byte)'N'); // no SSL / GSS encryption here
                 }
                 ReadStartupParams(startup);
                 server = new TcpClient { NoDelay = true };
                 server.Connect(Program.Upstream);
-                _ss = server.GetStream();
-                _ss.Write(startup, 0, startup.Length);
+                _serverStream = server.GetStream();
+                _serverStream.Write(startup, 0, startup.Length);
                 var back = new Thread(ServerToClient) { IsBackground = true };
                 back.Start();
                 ClientToServer();
@@ -119,10 +119,10 @@ namespace TsqlGateway
         {
             while (true)
             {
-                int type = _cs.ReadByte();
+                int type = _clientStream.ReadByte();
                 if (type < 0) return;
-                byte[] len = ReadExact(_cs, 4);
-                byte[] body = ReadExact(_cs, BE32(len, 0) - 4);
+                byte[] len = ReadExact(_clientStream, 4);
+                byte[] body = ReadExact(_clientStream, BE32(len, 0) - 4);
                 if (type == 'Q')
                 {
                     int p = 0;
@@ -139,7 +139,7 @@ namespace TsqlGateway
                     if (r.Sql != sql)
                     {
                         Program.Log("  -> {0}", r.Sql);
-                        body = Concat(Z(r.Sql));
+                        body = Concat(CString(r.Sql));
                     }
                 }
                 else if (type == 'P')
@@ -155,14 +155,14 @@ namespace TsqlGateway
                         Program.Log("  -> {0}", newSql);
                         byte[] rest = new byte[body.Length - p];
                         Array.Copy(body, p, rest, 0, rest.Length);
-                        body = Concat(Z(name), Z(newSql), rest);
+                        body = Concat(CString(name), CString(newSql), rest);
                     }
                 }
                 byte[] msg = new byte[5 + body.Length];
                 msg[0] = (byte)type;
                 PutBE32(msg, 1, body.Length + 4);
                 Array.Copy(body, 0, msg, 5, body.Length);
-                _ss.Write(msg, 0, msg.Length);
+                _serverStream.Write(msg, 0, msg.Length);
             }
         }
 
@@ -172,16 +172,16 @@ namespace TsqlGateway
             {
                 while (true)
                 {
-                    int type = _ss.ReadByte();
+                    int type = _serverStream.ReadByte();
                     if (type < 0) break;
-                    byte[] len = ReadExact(_ss, 4);
-                    byte[] body = ReadExact(_ss, BE32(len, 0) - 4);
+                    byte[] len = ReadExact(_serverStream, 4);
+                    byte[] body = ReadExact(_serverStream, BE32(len, 0) - 4);
                     if (type == 'Z' && body.Length == 1) _txStatus = body[0];
                     lock (_clientWrite)
                     {
-                        _cs.WriteByte((byte)type);
-                        _cs.Write(len, 0, 4);
-                        _cs.Write(body, 0, body.Length);
+                        _clientStream.WriteByte((byte)type);
+                        _clientStream.Write(len, 0, 4);
+                        _clientStream.Write(body, 0, body.Length);
                     }
                 }
             }
@@ -193,12 +193,12 @@ namespace TsqlGateway
         private void AnswerClient(string tag, string error)
         {
             var ms = new MemoryStream();
-            if (error == null) Msg(ms, 'C', Z(tag));
-            else Msg(ms, 'E', Concat(new[] { (byte)'S' }, Z("ERROR"), new[] { (byte)'V' }, Z("ERROR"),
-                                    new[] { (byte)'C' }, Z("58030"), new[] { (byte)'M' }, Z(error), new byte[] { 0 }));
+            if (error == null) Msg(ms, 'C', CString(tag));
+            else Msg(ms, 'E', Concat(new[] { (byte)'S' }, CString("ERROR"), new[] { (byte)'V' }, CString("ERROR"),
+                                    new[] { (byte)'C' }, CString("58030"), new[] { (byte)'M' }, CString(error), new byte[] { 0 }));
             Msg(ms, 'Z', new[] { _txStatus == (byte)'T' && error != null ? (byte)'E' : _txStatus });
             byte[] all = ms.ToArray();
-            lock (_clientWrite) _cs.Write(all, 0, all.Length);
+            lock (_clientWrite) _clientStream.Write(all, 0, all.Length);
         }
 
         /// <summary>
@@ -284,7 +284,7 @@ namespace TsqlGateway
             return s;
         }
 
-        private static byte[] Z(string s)
+        private static byte[] CString(string s)
         {
             byte[] t = Encoding.UTF8.GetBytes(s);
             byte[] r = new byte[t.Length + 1];

@@ -10,17 +10,17 @@ using System.Text;
 
 namespace TsqlGateway
 {
-    internal enum K { Space, Comment, Str, QIdent, Num, Word, Punct, DateLit }
+    internal enum TokenKind { Space, Comment, Str, QIdent, Num, Word, Punct, DateLit }
 
     internal sealed class Tok
     {
-        public K Kind;
+        public TokenKind Kind;
         public string Text;
         public bool Bracketed; // was a [bracketed] name
-        public Tok(K kind, string text) { Kind = kind; Text = text; }
-        public bool Trivia => Kind == K.Space || Kind == K.Comment;
-        public bool Is(string word) => (Kind == K.Word) && string.Equals(Text, word, StringComparison.OrdinalIgnoreCase);
-        public bool IsP(string p) => Kind == K.Punct && Text == p;
+        public Tok(TokenKind kind, string text) { Kind = kind; Text = text; }
+        public bool Trivia => Kind == TokenKind.Space || Kind == TokenKind.Comment;
+        public bool Is(string word) => (Kind == TokenKind.Word) && string.Equals(Text, word, StringComparison.OrdinalIgnoreCase);
+        public bool IsP(string p) => Kind == TokenKind.Punct && Text == p;
         public override string ToString() => Text;
     }
 
@@ -99,9 +99,9 @@ namespace TsqlGateway
         private static string Backup(List<Tok> s, Func<string, string, string> backup)
         {
             // BACKUP DATABASE <name> TO DISK = N'<path>' [WITH ...]
-            string db = s[2].Kind == K.QIdent ? s[2].Text.Trim('"') : s[2].Text;
+            string db = s[2].Kind == TokenKind.QIdent ? s[2].Text.Trim('"') : s[2].Text;
             int disk = s.FindIndex(t => t.Is("DISK"));
-            Tok path = disk > 0 ? s.Skip(disk).FirstOrDefault(t => t.Kind == K.Str) : null;
+            Tok path = disk > 0 ? s.Skip(disk).FirstOrDefault(t => t.Kind == TokenKind.Str) : null;
             if (path == null) return "BACKUP DATABASE: no DISK = '<file>' given";
             return backup(db, StrValue(path.Text));
         }
@@ -205,7 +205,7 @@ namespace TsqlGateway
                 // [bracketed] names to plain unquoted names so PostgreSQL's case folding matches the
                 // unquoted schema (FrmChangePrice.DbSetup.vb CREATE TABLE [dbo].[WrkTPriceChangeGridView]);
                 // the [dbo]. / dbo. owner prefix is dropped.
-                if (t.Kind == K.Word && t.Is("dbo") && NextSig(l, i) is int d && l[d].IsP("."))
+                if (t.Kind == TokenKind.Word && t.Is("dbo") && NextSig(l, i) is int d && l[d].IsP("."))
                 {
                     l.RemoveRange(i, d - i + 1); i--; continue;
                 }
@@ -221,22 +221,22 @@ namespace TsqlGateway
                 }
                 // 0xf hex literals (FrmChangePrice.StoredProc.vb 297 "sysstat & 0xf"): PostgreSQL 15 reads
                 // 0xf as 0 followed by an alias.
-                if (t.Kind == K.Num && t.Text.StartsWith("0x", StringComparison.OrdinalIgnoreCase))
+                if (t.Kind == TokenKind.Num && t.Text.StartsWith("0x", StringComparison.OrdinalIgnoreCase))
                 {
                     t.Text = long.Parse(t.Text.Substring(2), NumberStyles.HexNumber).ToString(CultureInfo.InvariantCulture);
                     continue;
                 }
                 // Access #date# literals, should the Access path send them (Mod_Common.vb GF_TypeChangeSQL).
-                if (t.Kind == K.DateLit) { t.Kind = K.Str; t.Text = Quote(t.Text.Trim('#')); continue; }
+                if (t.Kind == TokenKind.DateLit) { t.Kind = TokenKind.Str; t.Text = Quote(t.Text.Trim('#')); continue; }
                 // nvarchar / datetime types (clsPrintReportsMain.vb WrkCSV_List, FrmChangePrice.StoredProc.vb,
                 // FrmChangePrice.DbSetup.vb) and Access text(n) (clsPrintReportsMain.vb, Access path).
-                if (t.Kind == K.Word && !(PrevSig(l, i) is int pv && l[pv].IsP(".")))
+                if (t.Kind == TokenKind.Word && !(PrevSig(l, i) is int pv && l[pv].IsP(".")))
                 {
                     int nx = NextSig(l, i) ?? -1;
                     bool call = nx >= 0 && l[nx].IsP("(");
                     string m = MapType(t.Text);
                     if (m != null && (!call || !t.Is("datetime"))) { t.Text = m; continue; }
-                    if (t.Is("text") && call && NextSig(l, nx) is int n1 && l[n1].Kind == K.Num &&
+                    if (t.Is("text") && call && NextSig(l, nx) is int n1 && l[n1].Kind == TokenKind.Num &&
                         NextSig(l, n1) is int n2 && l[n2].IsP(")"))
                     { t.Text = "varchar"; continue; }
                 }
@@ -273,7 +273,7 @@ namespace TsqlGateway
                 var args = SplitArgs(l, open.Value + 1, close);
                 if (args.Count < 2) continue;
                 var typeToks = args[0].Where(t => !t.Trivia).ToList();
-                if (typeToks.Count == 0 || typeToks[0].Kind != K.Word || !TypeWords.Contains(typeToks[0].Text)) continue;
+                if (typeToks.Count == 0 || typeToks[0].Kind != TokenKind.Word || !TypeWords.Contains(typeToks[0].Text)) continue;
                 string baseType = typeToks[0].Text.ToLowerInvariant();
                 string type = MapType(baseType) ?? baseType;
                 string len = typeToks.Count > 1 ? Join(typeToks.Skip(1)) : "";
@@ -292,7 +292,7 @@ namespace TsqlGateway
                     }
                     if (fmt != null) expr = "to_char(" + expr + ", '" + fmt + "')";
                 }
-                var repl = new Tok(K.Word, "CAST(" + expr + " AS " + type + len + ")");
+                var repl = new Tok(TokenKind.Word, "CAST(" + expr + " AS " + type + len + ")");
                 l.RemoveRange(i, close - i + 1);
                 l.Insert(i, repl);
             }
@@ -320,7 +320,7 @@ namespace TsqlGateway
                     if (last < 0) continue;
                     n = Join(l.GetRange(b.Value + 1, last - b.Value - 1)).Trim();
                 }
-                else if (l[b.Value].Kind == K.Num) { n = l[b.Value].Text; last = b.Value; }
+                else if (l[b.Value].Kind == TokenKind.Num) { n = l[b.Value].Text; last = b.Value; }
                 else continue;
                 // end of this SELECT: the ')' closing its level, or the end of the statement
                 int depth = 0, end = l.Count;
@@ -330,7 +330,7 @@ namespace TsqlGateway
                     else if (l[j].IsP(")")) { if (depth == 0) { end = j; break; } depth--; }
                     else if (l[j].IsP(";") && depth == 0) { end = j; break; }
                 }
-                l.Insert(end, new Tok(K.Word, " LIMIT " + n + " "));
+                l.Insert(end, new Tok(TokenKind.Word, " LIMIT " + n + " "));
                 l.RemoveRange(a.Value, last - a.Value + 1);
             }
         }
@@ -368,7 +368,7 @@ namespace TsqlGateway
             int? a = NextSig(l, start - 1);
             if (a == null || a.Value >= end) return 0;
             Tok name = l[a.Value];
-            if (name.Kind != K.Word || name.Text.StartsWith("@") || IsKeyword(name.Text)) return 0;
+            if (name.Kind != TokenKind.Word || name.Text.StartsWith("@") || IsKeyword(name.Text)) return 0;
             int? eq = NextSig(l, a.Value);
             if (eq == null || eq.Value >= end || !l[eq.Value].IsP("=")) return 0;
             int? e = NextSig(l, eq.Value);
@@ -384,7 +384,7 @@ namespace TsqlGateway
             string trail = Join(l.GetRange(e.Value, end - e.Value)).Substring(expr.Length);
             int removed = end - a.Value;
             l.RemoveRange(a.Value, removed);
-            l.Insert(a.Value, new Tok(K.Word, expr + " AS " + name.Text + trail));
+            l.Insert(a.Value, new Tok(TokenKind.Word, expr + " AS " + name.Text + trail));
             return 1 - removed;
         }
 
@@ -442,18 +442,18 @@ namespace TsqlGateway
                 if (char.IsWhiteSpace(c))
                 {
                     while (i < n && char.IsWhiteSpace(s[i])) i++;
-                    r.Add(new Tok(K.Space, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Space, s.Substring(st, i - st)));
                 }
                 else if (c == '-' && i + 1 < n && s[i + 1] == '-')
                 {
                     while (i < n && s[i] != '\n') i++;
-                    r.Add(new Tok(K.Comment, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Comment, s.Substring(st, i - st)));
                 }
                 else if (c == '/' && i + 1 < n && s[i + 1] == '*')
                 {
                     int e = s.IndexOf("*/", i + 2, StringComparison.Ordinal);
                     i = e < 0 ? n : e + 2;
-                    r.Add(new Tok(K.Comment, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Comment, s.Substring(st, i - st)));
                 }
                 else if (c == '\'' || ((c == 'N' || c == 'n' || c == 'E' || c == 'e') && i + 1 < n && s[i + 1] == '\'' && !PrevIsWordChar(s, i)))
                 {
@@ -467,14 +467,14 @@ namespace TsqlGateway
                         if (s[i] == '\'') { if (i + 1 < n && s[i + 1] == '\'') { i += 2; continue; } i++; break; }
                         i++;
                     }
-                    r.Add(new Tok(K.Str, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Str, s.Substring(st, i - st)));
                 }
                 else if (c == '"')
                 {
                     int e = s.IndexOf('"', i + 1);
                     while (e >= 0 && e + 1 < n && s[e + 1] == '"') e = s.IndexOf('"', e + 2);
                     i = e < 0 ? n : e + 1;
-                    r.Add(new Tok(K.QIdent, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.QIdent, s.Substring(st, i - st)));
                 }
                 else if (c == '[' && !AfterOperand(r))
                 {
@@ -484,9 +484,9 @@ namespace TsqlGateway
                     if (inner != null && inner.Length > 0 && !char.IsDigit(inner[0]) && inner.All(ch => char.IsLetterOrDigit(ch) || ch == '_' || ch == '#' || ch == '@' || ch == '$' || ch == ' '))
                     {
                         i = e + 1;
-                        r.Add(new Tok(K.Word, inner.Contains(' ') ? "\"" + inner.ToLowerInvariant() + "\"" : inner) { Bracketed = true });
+                        r.Add(new Tok(TokenKind.Word, inner.Contains(' ') ? "\"" + inner.ToLowerInvariant() + "\"" : inner) { Bracketed = true });
                     }
-                    else { i++; r.Add(new Tok(K.Punct, "[")); }
+                    else { i++; r.Add(new Tok(TokenKind.Punct, "[")); }
                 }
                 else if (char.IsDigit(c) || (c == '.' && i + 1 < n && char.IsDigit(s[i + 1])))
                 {
@@ -504,29 +504,29 @@ namespace TsqlGateway
                             while (i < n && char.IsDigit(s[i])) i++;
                         }
                     }
-                    r.Add(new Tok(K.Num, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Num, s.Substring(st, i - st)));
                 }
                 else if (c == '#' && i + 1 < n && char.IsDigit(s[i + 1]) && DateLitEnd(s, i) is int de)
                 {
                     i = de;
-                    r.Add(new Tok(K.DateLit, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.DateLit, s.Substring(st, i - st)));
                 }
                 else if (char.IsLetter(c) || c == '_' || c == '@' || c == '#')
                 {
                     i++;
                     while (i < n && (char.IsLetterOrDigit(s[i]) || s[i] == '_' || s[i] == '@' || s[i] == '#' || s[i] == '$')) i++;
-                    r.Add(new Tok(K.Word, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Word, s.Substring(st, i - st)));
                 }
                 else if (c == '$' && DollarEnd(s, i) is int qe)
                 {
                     i = qe;
-                    r.Add(new Tok(K.Str, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Str, s.Substring(st, i - st)));
                 }
                 else
                 {
                     string two = i + 1 < n ? s.Substring(i, 2) : "";
                     if (two == "<>" || two == "<=" || two == ">=" || two == "!=" || two == "::" || two == "||" || two == ":=") i += 2; else i++;
-                    r.Add(new Tok(K.Punct, s.Substring(st, i - st)));
+                    r.Add(new Tok(TokenKind.Punct, s.Substring(st, i - st)));
                 }
             }
             return r;
@@ -538,8 +538,8 @@ namespace TsqlGateway
         {
             if (r.Count == 0) return false;
             Tok last = r[r.Count - 1];
-            if (last.Kind == K.Num || last.Kind == K.QIdent || last.IsP(")") || last.IsP("]")) return true;
-            return last.Kind == K.Word && !last.Bracketed;
+            if (last.Kind == TokenKind.Num || last.Kind == TokenKind.QIdent || last.IsP(")") || last.IsP("]")) return true;
+            return last.Kind == TokenKind.Word && !last.Bracketed;
         }
 
         // #2014/03/11# style Access date literal: digits and / - : space up to the closing #
