@@ -594,7 +594,7 @@ Public Module mod_Master_cmn
                     strSelect &= " WHERE DEL_FLG = 0"
                     ' MstCommon holds several code lists in one table. MstNo picks the list and
                     ' MstSubNo is the stored value. These lists are never filtered by shop.
-                    strSelect &= " AND MstNo = " & 1
+                    strSelect &= " AND MstNo = " & PB_FRACTION_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
                     strDisp = "Note"
@@ -605,7 +605,7 @@ Public Module mod_Master_cmn
                     strSelect = "SELECT MstSubNo, Note"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 2
+                    strSelect &= " AND MstNo = " & PB_TAX_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
                     strDisp = "Note"
@@ -616,7 +616,7 @@ Public Module mod_Master_cmn
                     strSelect = "SELECT MstSubNo, Note"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 3
+                    strSelect &= " AND MstNo = " & PB_SURUSINAI_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
                     strDisp = "Note"
@@ -650,7 +650,7 @@ Public Module mod_Master_cmn
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
-                    strSelect &= " AND MstNo = " & 25
+                    strSelect &= " AND MstNo = " & PB_CLIENT_SEARCH_COMBO_ITEM
                     strSelect &= " ORDER BY MstSubNo"
                     strDisp = "Note"
                     strValm = "MstSubNo"
@@ -661,7 +661,7 @@ Public Module mod_Master_cmn
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
-                    strSelect &= " AND MstNo = " & 6
+                    strSelect &= " AND MstNo = " & PB_10YEN_MSTNO
                     strSelect &= " ORDER BY MstSubNo"
                     strDisp = "Note"
                     strValm = "MstSubNo"
@@ -1277,7 +1277,7 @@ Public Module mod_Master_cmn
                                  " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 1
+                    strSelect &= " AND MstNo = " & PB_FRACTION_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -1294,7 +1294,7 @@ Public Module mod_Master_cmn
                                  " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 2
+                    strSelect &= " AND MstNo = " & PB_TAX_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -1311,7 +1311,7 @@ Public Module mod_Master_cmn
                                   " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 3
+                    strSelect &= " AND MstNo = " & PB_SURUSINAI_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -1380,7 +1380,7 @@ Public Module mod_Master_cmn
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
-                    strSelect &= " AND MstNo = " & 25
+                    strSelect &= " AND MstNo = " & PB_CLIENT_SEARCH_COMBO_ITEM
                     strSelect &= " ORDER BY MstSubNo"
 
                     strDisp = "Note"
@@ -1397,7 +1397,7 @@ Public Module mod_Master_cmn
                                     " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 29    '請求区分
+                    strSelect &= " AND MstNo = " & PB_SEIKYU_KBN    '請求区分
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -1414,7 +1414,7 @@ Public Module mod_Master_cmn
                                     " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 6
+                    strSelect &= " AND MstNo = " & PB_10YEN_MSTNO
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -1430,7 +1430,7 @@ Public Module mod_Master_cmn
                                     " MstCommon.Note AS Memo"
                     strSelect &= " FROM MstCommon "
                     strSelect &= " WHERE DEL_FLG = 0"
-                    strSelect &= " AND MstNo = " & 30      '消費税率区分
+                    strSelect &= " AND MstNo = " & PB_TAX_KBN      '消費税率区分
                     strSelect &= " AND HanbaitenID = " & gintHanbaitenId
                     strSelect &= " ORDER BY MstSubNo"
 
@@ -2326,7 +2326,7 @@ Public Module mod_Master_cmn
             mySQL = "SELECT TantoRecordID"
             mySQL &= " FROM MstCourseTantoRecord"
             mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-            mySQL &= " AND DEL_FLG = " & 0
+            mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
             mySQL &= " AND Course_ID = " & in_CourseID
 
             ' Shop rule, as everywhere in this module: a shop condition is added only under
@@ -2383,7 +2383,7 @@ Public Module mod_Master_cmn
             mySQL = "SELECT TantoRecordID, Emp_ID, StartDate, EndDate"
             mySQL &= " FROM MstCourseTantoRecord"
             mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-            mySQL &= " AND DEL_FLG = " & 0
+            mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
             mySQL &= " AND Course_ID = " & in_CourseID
             ' This finds the record whose StartDate..EndDate range contains the new start date.
             ' Both ends are inclusive, so a record ending on the new start date still counts as
@@ -2460,7 +2460,7 @@ Public Module mod_Master_cmn
                     outSQL &= ",USERNAME = '" & Replace(gstrPCName, "'", "''") & "'"
                     outSQL &= ",MODDATE = " & GF_Change_SQL_DATE(True)
                     outSQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                    outSQL &= " AND DEL_FLG = " & 0
+                    outSQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                     outSQL &= " AND TantoRecordID = " & nBackID
 
                     If gstrVersionSeries = "1.6" Then
@@ -2502,7 +2502,7 @@ Public Module mod_Master_cmn
                     mySQL = "SELECT Emp_ID, StartDate"
                     mySQL &= " FROM MstCourseTantoRecord"
                     mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                    mySQL &= " AND DEL_FLG = " & 0
+                    mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                     mySQL &= " AND Course_ID = " & in_CourseID
                     mySQL &= " AND EndDate = " & VALUE_LAST_DATE
                     If gstrVersionSeries = "1.6" Then
@@ -2537,7 +2537,7 @@ Public Module mod_Master_cmn
                 ' ones. All of the course's records are read in StartDate order.
                 mySQL &= " FROM MstCourseTantoRecord"
                 mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                mySQL &= " AND DEL_FLG = " & 0
+                mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                 mySQL &= " AND Course_ID = " & in_CourseID
                 If gstrVersionSeries = "1.6" Then
                     If g_MltiBasedFlg = True Then
@@ -2651,7 +2651,7 @@ Public Module mod_Master_cmn
             mySQL = "SELECT TantoRecordID"
             mySQL &= " FROM MstCollectingCourseTantoRecord"
             mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-            mySQL &= " AND DEL_FLG = " & 0
+            mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
             ' Existence check: only the row count is used, to tell whether this collection course
             ' has any history.
             mySQL &= " AND Collect_ID = " & in_CourseID
@@ -2700,7 +2700,7 @@ Public Module mod_Master_cmn
             mySQL = "SELECT TantoRecordID, Emp_ID, StartDate, EndDate"
             mySQL &= " FROM MstCollectingCourseTantoRecord"
             mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-            mySQL &= " AND DEL_FLG = " & 0
+            mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
             mySQL &= " AND Collect_ID = " & in_CourseID
             mySQL &= " AND StartDate <= " & in_StartDate
             mySQL &= " AND EndDate >= " & in_StartDate
@@ -2759,7 +2759,7 @@ Public Module mod_Master_cmn
                     outSQL &= ",USERNAME = '" & Replace(gstrPCName, "'", "''") & "'"
                     outSQL &= ",MODDATE = " & GF_Change_SQL_DATE(True)
                     outSQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                    outSQL &= " AND DEL_FLG = " & 0
+                    outSQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                     outSQL &= " AND TantoRecordID = " & nBackID
                     If gstrVersionSeries = "1.6" Then
                         If g_MltiBasedFlg = True Then
@@ -2794,7 +2794,7 @@ Public Module mod_Master_cmn
                     mySQL = "SELECT Emp_ID, StartDate"
                     mySQL &= " FROM MstCollectingCourseTantoRecord"
                     mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                    mySQL &= " AND DEL_FLG = " & 0
+                    mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                     mySQL &= " AND Collect_ID = " & in_CourseID
                     mySQL &= " AND EndDate = " & VALUE_LAST_DATE
                     If gstrVersionSeries = "1.6" Then
@@ -2825,7 +2825,7 @@ Public Module mod_Master_cmn
                 mySQL = "SELECT Emp_ID, StartDate, EndDate"
                 mySQL &= " FROM MstCollectingCourseTantoRecord"
                 mySQL &= " WHERE HanbaitenID = " & gintHanbaitenId
-                mySQL &= " AND DEL_FLG = " & 0
+                mySQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
                 mySQL &= " AND Collect_ID = " & in_CourseID
                 If gstrVersionSeries = "1.6" Then
                     If g_MltiBasedFlg = True Then

@@ -404,7 +404,7 @@ Partial Public Class clsDaityoLower
         strSQL = strSQL & " FROM TblMisyukin"
         strSQL = strSQL & " WHERE ClientID = " & intClientID
         strSQL = strSQL & " AND UriageYm = " & intYM
-        strSQL = strSQL & " AND DEL_FLG = " & 0
+        strSQL = strSQL & " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
 
         strSQL = strSQL & " AND CollectKindID = " & intCollectKind
 
@@ -526,7 +526,7 @@ Partial Public Class clsDaityoLower
         strSQL = strSQL & " FROM TblSeikyu"
         strSQL = strSQL & " WHERE ClientID = " & intClientID
         strSQL = strSQL & " AND UriageYm = " & intYM
-        strSQL = strSQL & " AND DEL_FLG = " & 0
+        strSQL = strSQL & " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
 
         strSQL = strSQL & " AND CollectKindID = " & intCollectKind
 

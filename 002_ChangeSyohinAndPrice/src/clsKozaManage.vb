@@ -351,7 +351,7 @@ Public Class clsKozaManage
 
         strSQL = "SELECT Note FROM MstCommon "
         strSQL = strSQL & "WHERE HanbaitenID = " & gintHanbaitenId
-        strSQL = strSQL & " AND MstNo = " & 27 & " "
+        strSQL = strSQL & " AND MstNo = " & PB_MEIJI_DENSO_TOOL_PATH & " "
 
         Try
             If Db.GF_DBOpen = False Then Return False

@@ -147,8 +147,8 @@ Partial Public Class frmDataSearch
 
         strSQL = "SELECT MstSubNo, Note FROM MstCommon "
         strSQL &= "WHERE HanbaitenID = " & gintHanbaitenId
-        strSQL &= " AND MstNo = " & 2 & " "
-        strSQL &= " AND DEL_FLG = " & 0
+        strSQL &= " AND MstNo = " & PB_TAX_MSTNO & " "
+        strSQL &= " AND DEL_FLG = " & MST_DEL_FLG_OFF_VALUE
 
         ' The combo shows Note and keeps MstSubNo as its value.
         objClsDB.GS_SetDataCombo(strSQL, "Note", "MstSubNo", True, cmbTaxKubun, True)

@@ -140,9 +140,9 @@ Partial Public Class frmDataSearchXGA
 
         strSQL = strSQL & "WHERE HanbaitenID = " & CStr(gintHanbaitenId)
 
-        strSQL = strSQL & " AND MstNo = " & CStr(2) & " "
+        strSQL = strSQL & " AND MstNo = " & CStr(PB_TAX_MSTNO) & " "
 
-        strSQL = strSQL & " AND DEL_FLG = " & CStr(0)
+        strSQL = strSQL & " AND DEL_FLG = " & CStr(MST_DEL_FLG_OFF_VALUE)
 
 
         objClsDB.GS_SetDataCombo(strSQL, "Note", "MstSubNo", True, cmbTaxKubun, True)

@@ -479,7 +479,7 @@ Module mod_Report_cmn
                     strSQL = strSQL & " FROM MstCommon"
                     strSQL = strSQL & " WHERE HanbaitenID = " & gintHanbaitenId
                     strSQL = strSQL & " AND MstSubNo = " & in_DeliveryTypeID
-                    strSQL = strSQL & " AND MstNo = " & 16
+                    strSQL = strSQL & " AND MstNo = " & PB_DELIVERY_WAY
                     strSQL = strSQL & " AND DEL_FLG = 0"
                     If cDB.GF_DBReader(strSQL, OCR, CommandBehavior.SingleRow) = False Then
                         Exit Try
@@ -507,7 +507,7 @@ Module mod_Report_cmn
             strSQL = strSQL & " FROM MstCommon"
             strSQL = strSQL & " WHERE HanbaitenID = " & gintHanbaitenId
             strSQL = strSQL & " AND MstSubNo = " & in_HolidayDeliveryID
-            strSQL = strSQL & " AND MstNo = " & 10
+            strSQL = strSQL & " AND MstNo = " & PB_HOLIDAY_DELI_MSTNO
             strSQL = strSQL & " AND DEL_FLG = 0"
             If cDB.GF_DBReader(strSQL, OCR, CommandBehavior.SingleRow) = False Then
                 Exit Try

@@ -218,7 +218,7 @@ Public Class seikyu_cmn
         Else
             '2009/12/18 顧客統合
             '銀行振替、郵便振替(窓/自動)の場合、グローバル設定にセットされている口座振替設定から振替日を取得します。
-            If clsKozaInfo.pbt_ItakuInfo.sDebitMethod = "1" Or clsKozaInfo.pbt_ItakuInfo.sDebitMethod = "4" Or clsKozaInfo.pbt_ItakuInfo.sDebitMethod = CStr(9) Then
+            If clsKozaInfo.pbt_ItakuInfo.sDebitMethod = "1" Or clsKozaInfo.pbt_ItakuInfo.sDebitMethod = "4" Or clsKozaInfo.pbt_ItakuInfo.sDebitMethod = CStr(PB_TRUST_DEBITMETHOD_KYUHAN_RISONA) Then
                 ' Debit methods "1", "4" and "9" use the first transfer date from the consignment
                 ' settings, converted to yyyyMMdd.
                 sttValue.intFurikaeDate = GF_DateToInt(clsKozaInfo.pbt_ItakuInfo.sFurikaeDate1, enuChangeYMD.ChangeYYYYMMDD)
