@@ -688,7 +688,7 @@ Partial Public Class frmDataSearch
         If pblnMultiSelect Then
             dtgDaityo.EndEdit()
             For Each objRow As DataGridViewRow In dtgDaityo.Rows
-                If CBool(GS_NullToIIf(objRow.Cells(COLUMN_CHECKBOX).Value, False) = True) Then lstRows.Add(objRow)
+                If CBool(GS_NullToIIf(objRow.Cells(COLUMN_CHECKBOX).Value, False)) Then lstRows.Add(objRow)
             Next
         ElseIf dtgDaityo.SelectedCells.Count > 0 Then
             lstRows.Add(dtgDaityo.Rows(dtgDaityo.SelectedCells(0).RowIndex))
@@ -759,7 +759,7 @@ Partial Public Class frmDataSearch
         If dtvObj.Columns(strColumnName) Is Nothing Then Return False
         dtvObj.EndEdit()
         For Each objRow As DataGridViewRow In dtvObj.Rows
-            If CBool(GS_NullToIIf(objRow.Cells(strColumnName).Value, False) = True) Then Return True
+            If CBool(GS_NullToIIf(objRow.Cells(strColumnName).Value, False)) Then Return True
         Next
         Return False
     End Function
