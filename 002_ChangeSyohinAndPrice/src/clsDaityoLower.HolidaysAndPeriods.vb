@@ -109,11 +109,11 @@ Partial Public Class clsDaityoLower
                         intItemCnt = PF_AnotherWeek(dteCntMotome, clsContract, 1)
                     Case enuKadouType.tob_ReservedWeek
                         intItemCnt = PF_ReservedWeek(dteCntMotome, clsContract, dteSearchDate)
-                    Case enuKadouType.tob_FourthWeek
+                    Case enuKadouType.tob_TwoWeekLater
                         intItemCnt = PF_AnotherWeek(dteCntMotome, clsContract, 2)
-                    Case enuKadouType.tob_BeforeLastWeek
+                    Case enuKadouType.tob_ThreeWeekLater
                         intItemCnt = PF_AnotherWeek(dteCntMotome, clsContract, 3)
-                    Case enuKadouType.tob_ThirdWeekFromEnd
+                    Case enuKadouType.tob_FourWeekLater
                         intItemCnt = PF_AnotherWeek(dteCntMotome, clsContract, 4)
                 End Select
             Else
@@ -126,11 +126,11 @@ Partial Public Class clsDaityoLower
                         intItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 1, srtItemCnt, clsContractRireki)
                     Case enuKadouType.tob_ReservedWeek
                         intItemCnt = PF_ReservedWeekFromDeliveryChange(dteCntMotome, clsContract, clsContractRireki.GF_GetRirekiDeliveryTypeData(GF_DateToInt(dteCntMotome, enuChangeYMD.ChangeYYYYMMDD), 0), dteSearchDate, srtItemCnt)
-                    Case enuKadouType.tob_FourthWeek
+                    Case enuKadouType.tob_TwoWeekLater
                         intItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 2, srtItemCnt, clsContractRireki)
-                    Case enuKadouType.tob_BeforeLastWeek
+                    Case enuKadouType.tob_ThreeWeekLater
                         intItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 3, srtItemCnt, clsContractRireki)
-                    Case enuKadouType.tob_ThirdWeekFromEnd
+                    Case enuKadouType.tob_FourWeekLater
                         intItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 4, srtItemCnt, clsContractRireki)
                 End Select
             End If
@@ -322,11 +322,11 @@ Partial Public Class clsDaityoLower
                         intDeliveryItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 1, srtItemCnt, clsContractRireki)
                     Case enuKadouType.tob_ReservedWeek
                         intDeliveryItemCnt = PF_ReservedWeekFromDeliveryChange(dteCntMotome, clsContract, clsContractRireki.GF_GetRirekiDeliveryTypeData(GF_DateToInt(dteCntMotome, enuChangeYMD.ChangeYYYYMMDD), 0), dteStopYMD, srtItemCnt)
-                    Case enuKadouType.tob_FourthWeek
+                    Case enuKadouType.tob_TwoWeekLater
                         intDeliveryItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 2, srtItemCnt, clsContractRireki)
-                    Case enuKadouType.tob_BeforeLastWeek
+                    Case enuKadouType.tob_ThreeWeekLater
                         intDeliveryItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 3, srtItemCnt, clsContractRireki)
-                    Case enuKadouType.tob_ThirdWeekFromEnd
+                    Case enuKadouType.tob_FourWeekLater
                         intDeliveryItemCnt = PF_AnotherWeekFromDeliveryChange(dteCntMotome, clsContract, 4, srtItemCnt, clsContractRireki)
                 End Select
 

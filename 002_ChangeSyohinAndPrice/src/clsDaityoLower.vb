@@ -24,9 +24,9 @@ Partial Public Class clsDaityoLower
         tob_EveryWeek = enuDeliveryType.EVERY_WEEK
         tob_AnotherWeek = enuDeliveryType.EVERY_TWO_WEEKS
         tob_ReservedWeek = enuDeliveryType.WEEK_SELECT
-        tob_FourthWeek = enuDeliveryType.TWO_WEEK_LATER
-        tob_BeforeLastWeek = enuDeliveryType.THREE_WEEK_LATER
-        tob_ThirdWeekFromEnd = enuDeliveryType.FOUR_WEEK_LATER
+        tob_TwoWeekLater = enuDeliveryType.TWO_WEEK_LATER
+        tob_ThreeWeekLater = enuDeliveryType.THREE_WEEK_LATER
+        tob_FourWeekLater = enuDeliveryType.FOUR_WEEK_LATER
     End Enum
 
     '納品の集合区分(DoubleDeliveryFLG)
