@@ -81,6 +81,8 @@ Partial Public Class FrmChangePrice
                 ' An exception shows the message but leaves the form open without the work tables
                 ' or stored procedures.
                 Call GS_OkOnlyCriticalMSG(ex.Message & vbCrLf & "画面起動処理中にエラーが発生しました。" & vbCrLf & "申し訳ありませんが画面はそのままで（株）サンプルシステムまでご連絡ください。")
+                '接続クローズ
+                Call cmData.GS_DBClose()
             End Try
         End If
     End Sub
