@@ -106,9 +106,8 @@ Partial Public Class FrmChangePrice
                 rptChangeList.Document.CacheToDisk = True
 
 
-                If objFRMPrint.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    objFRMPrint.Dispose()
-                End If
+                objFRMPrint.ShowDialog()
+                objFRMPrint.Dispose()
 
                 'Step4 帳票廃棄
                 rptChangeList.Dispose()
@@ -151,9 +150,8 @@ Partial Public Class FrmChangePrice
                 rptChangeList.Document.CacheToDisk = True
 
 
-                If objFRMPrint.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    objFRMPrint.Dispose()
-                End If
+                objFRMPrint.ShowDialog()
+                objFRMPrint.Dispose()
 
                 'Step4 帳票廃棄
                 rptChangeList.Dispose()
@@ -193,9 +191,8 @@ Partial Public Class FrmChangePrice
                 rptChangeList.Document.CacheToDisk = True
 
 
-                If objFRMPrint.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    objFRMPrint.Dispose()
-                End If
+                objFRMPrint.ShowDialog()
+                objFRMPrint.Dispose()
 
                 'Step4 帳票廃棄
                 rptChangeList.Dispose()
@@ -486,7 +483,10 @@ Partial Public Class FrmChangePrice
 
                     If Me.dgv_FromSyohinList.RowCount = 0 Then
                         '商品登録制御
-                        If Not Lock() Then Exit Sub
+                        If Not Lock() Then
+                            objSearch.Dispose()
+                            Exit Sub
+                        End If
                     End If
 
                     idx = 0
@@ -522,6 +522,7 @@ Partial Public Class FrmChangePrice
 
                 End If
         End Select
+        objSearch.Dispose()
 
         If existAlreadySelectedItem Then
             GS_OkOnlyInfoMSG("既にリストに存在している商品の追加はスキップされました。")

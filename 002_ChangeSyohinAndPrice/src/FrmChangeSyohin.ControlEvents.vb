@@ -122,6 +122,7 @@ Partial Public Class FrmChangeSyohin
                     lbl_SyohinPrice_A.Text = "\" & Format(p_SyohinInfo_After.intPrice, "#,##0")
                 End If
         End Select
+        frmDataSearchXGA.Dispose()
 
         ' The notice is shown once after all picked items are processed, however many of them were
         ' skipped.

@@ -498,6 +498,7 @@ Public Class frmOutputCSV
             PS_Init(False)
             txt_SyohinCD.Focus()
         End If
+        DataSearch.Dispose()
 
         If blnDoubleCheck Then
             ' One message covers all skipped duplicates and is shown after the loop.
@@ -623,6 +624,7 @@ Public Class frmOutputCSV
             p_CourseInfo_Search = Nothing
 
         End If
+        DataSearch.Dispose()
         If blnDoubleCheck Then
             GS_OkOnlyInfoMSG("既にリストに存在している配達コースの追加はスキップされました。")
         End If
