@@ -301,6 +301,7 @@ Partial Public Class FrmChangePrice
 
         If Not objDb.GF_DBReader(strsql, drData, CType(-1, CommandBehavior)) Then
             objDb.GS_DBClose()
+            Exit Sub
         End If
 
         If drData.HasRows Then
@@ -532,7 +533,7 @@ Partial Public Class FrmChangePrice
 
                 'データのクライアント情報を取得する
                 If GF_GetClientInfo(drData("ClientID"), strName, strYomi) = False Then
-                    Return 0
+                    Return -1
                 End If
 
                 Dim strSyohinCD As String = ""
@@ -540,7 +541,7 @@ Partial Public Class FrmChangePrice
                 Dim strSyohinWakuID As String = ""
                 '商品情報を取得する
                 If PF_GetSyohinInfo(intSyohinID, strSyohinCD, strSyohinName, strSyohinWakuID) = False Then
-                    Return 0
+                    Return -1
                 End If
                 GS_OkOnlyCriticalMSG("顧客：" & strName & " " & strYomi & vbNewLine & _
                                       "商品：" & strSyohinCD & " " & strSyohinName & " " & strSyohinWakuID & vbNewLine & _
