@@ -81,7 +81,9 @@ Partial Public Class FrmChangePrice
             strColumn += "ChangeDate, "
             strColumn2 &= Format(Now(), "yyyyMMdd") & ", "
             strColumn += "RirekiID, "
-            strColumn2 &= PF_GetContractRirekiID(intContractID) & ", "
+            intResult = PF_GetContractRirekiID(intContractID)
+            If intResult = -1 Then Throw New Exception
+            strColumn2 &= intResult & ", "
             strColumn += "AddNewFlg, "
             strColumn2 &= "1, " '新しいレコードであるというフラグ-1-を設定
             strColumn += "ActionID, "
@@ -196,6 +198,8 @@ Partial Public Class FrmChangePrice
 
         Catch Ex As Exception '消費税対応の為Windows版修正　2013/08/02
 
+        Finally
+            DB.GS_DBClose()
         End Try
 
         ' Any failure returns False, including one after the contract UPDATE has run. The contract
@@ -492,7 +496,9 @@ Partial Public Class FrmChangePrice
             strColumn += "RirekiID, "
             ' The history ID is one more than the highest for this contract within the dealer, so
             ' with IDs 1 to 4 present the next is 5.
-            strColumn2 &= PF_GetContractRirekiID(intContractID) & ", "
+            intResult = PF_GetContractRirekiID(intContractID)
+            If intResult = -1 Then Throw New Exception
+            strColumn2 &= intResult & ", "
             strColumn += "AddNewFlg, "
             strColumn2 &= "1, " '新しいレコードであるというフラグ-1-を設定
             strColumn += "ActionID, "
@@ -617,6 +623,8 @@ Partial Public Class FrmChangePrice
         Catch ex As Exception
             blnResult = False
 
+        Finally
+            DB.GS_DBClose()
         End Try
 
         PF_MakePriceChangeRireki = blnResult
@@ -655,7 +663,7 @@ Partial Public Class FrmChangePrice
 
 
             DR.Read()
-            PF_GetContractRirekiID = DR("MaxID") + 1
+            If IsDBNull(DR("MaxID")) Then PF_GetContractRirekiID = 1 Else PF_GetContractRirekiID = DR("MaxID") + 1
 
         Catch ex As Exception
             PF_GetContractRirekiID = -1
