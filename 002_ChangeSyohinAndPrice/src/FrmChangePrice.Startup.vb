@@ -129,6 +129,7 @@ Partial Public Class FrmChangePrice
             'データの取得
             If Not cDB.GF_DBReader(strSQL, drRS, CType(-1, CommandBehavior)) Then
                 cDB.GS_DBClose()
+                Throw New Exception
             End If
 
 
@@ -141,8 +142,8 @@ Partial Public Class FrmChangePrice
             End If
 
         Catch ex As Exception
-            ' Errors are swallowed, and p_intKanriYM then keeps the value the caller passed in.
-            Err.Clear()
+            ' Errors go to the caller, so billing is not run from a management month of 0.
+            Throw
         Finally
 
             'クローズ処理
@@ -521,6 +522,10 @@ Partial Public Class FrmChangePrice
             GS_OkOnlyExclamationMSG(Ex.Message & vbCrLf & "が発生しました。" & vbCrLf & _
                                     "処理中にエラーが発生しました。" & vbCrLf & _
                                     "申し訳ありませんが画面はそのままで（株）さくらヴァンまでご連絡ください。")
+        Finally
+            cDB.GS_DRClose(drRS)
+            'DBのクローズ処理
+            cDB.GS_DBClose()
         End Try
         Return result
     End Function
@@ -545,6 +550,9 @@ Partial Public Class FrmChangePrice
             GS_OkOnlyExclamationMSG(Ex.Message & vbCrLf & "が発生しました。" & vbCrLf & _
                                     "処理中にエラーが発生しました。" & vbCrLf & _
                                     "申し訳ありませんが画面はそのままで（株）さくらヴァンまでご連絡ください。")
+        Finally
+            'DBのクローズ処理
+            cDB.GS_DBClose()
         End Try
         Return result
     End Function
