@@ -132,6 +132,8 @@ Partial Public Class FrmChangePrice
         strSQL = strSQL & "		BEGIN" & vbCrLf
         strSQL = strSQL & "			FETCH NEXT FROM GetContract" & vbCrLf
         strSQL = strSQL & "			Into @RirekiTemp, @DeliveryStartYMD, @DeliveryEndYMD, @Price" & vbCrLf
+        strSQL = strSQL & "			If @@FETCH_STATUS <> 0" & vbCrLf
+        strSQL = strSQL & "				Break" & vbCrLf
         strSQL = strSQL & "" & vbCrLf
         strSQL = strSQL & "			--チェックする履歴の最大値を取得" & vbCrLf
         strSQL = strSQL & "			If @DeliveryMax > IsNull(@DeliveryEndYMD, 0) And IsNull(@DeliveryEndYMD, 0) <> 0" & vbCrLf
@@ -306,6 +308,7 @@ Partial Public Class FrmChangePrice
             End If
 
         Catch ex As Exception
+            blnRtn = False
             Err.Clear()
         Finally
             clsDBInfo.GS_DRClose(dr)
