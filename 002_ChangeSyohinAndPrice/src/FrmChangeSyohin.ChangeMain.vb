@@ -58,6 +58,7 @@ Partial Public Class FrmChangeSyohin
         If Not cDB.GF_DBOpen() Then Exit Sub
         If Not cDB.GF_DBReader(strSql, oleDbRd, CType(-1, CommandBehavior)) Then
             cDB.GS_DBClose()
+            Exit Sub
         End If
         Try
             If oleDbRd.HasRows Then
@@ -342,6 +343,9 @@ During:
 
             End While
 
+            ' The reader is past its last row here, so the error handler must not read from it.
+            boolFindChk = False
+
             ' 請求データ更新
             If PF_SeikyuCalc(intClientIDPre, intShopIDPre) = False Then
                 Throw New Exception
@@ -374,6 +378,9 @@ During:
                 Dim strClientName As String = ""
                 Dim strClientKana As String = ""
                 If GF_GetClientInfo(oleDbRd.Item("ClientID"), strClientName, strClientKana) = False Then
+                    '防護解除
+                    Call rock.DelRockInfo(sttLockParam)
+                    rock = Nothing
                     Return False
                 End If
 
@@ -422,8 +429,8 @@ During:
                 strSql &= " AND ShopID = " & intShopID
             End If
 
-            If Not utlDB.GF_DBOpen Then Exit Try
-            If Not utlDB.GF_DBReader(strSql, oleDbRd, CType(-1, CommandBehavior)) Then Exit Try
+            If Not utlDB.GF_DBOpen Then IsTarget = False : Exit Try
+            If Not utlDB.GF_DBReader(strSql, oleDbRd, CType(-1, CommandBehavior)) Then IsTarget = False : Exit Try
 
             oleDbRd.Read()
 
@@ -469,8 +476,8 @@ During:
             End If
             strSql &= " ORDER BY RirekiID DESC"
 
-            If Not utlDB.GF_DBOpen Then Exit Try
-            If Not utlDB.GF_DBReader(strSql, oleDbRd, CType(-1, CommandBehavior)) Then Exit Try
+            If Not utlDB.GF_DBOpen Then IsTarget = False : Exit Try
+            If Not utlDB.GF_DBReader(strSql, oleDbRd, CType(-1, CommandBehavior)) Then IsTarget = False : Exit Try
 
             If oleDbRd.HasRows Then
                 While oleDbRd.Read

@@ -1199,6 +1199,7 @@ Public Class frmOutputCSV
         If cls_DB.GF_DBReader(strSQL, dr_SyohinInfo, CType(-1, CommandBehavior)) = False Then
             ''クローズ
             cls_DB.GS_DBClose()
+            Exit Sub
         End If
 
         ''データがある場合とない場合
