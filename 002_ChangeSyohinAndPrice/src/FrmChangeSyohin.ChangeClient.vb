@@ -82,9 +82,13 @@ Partial Public Class FrmChangeSyohin
 
                 strInsertColumSQL = strInsertColumSQL & "RirekiID, "
                 ' The ID is the highest RirekiID for this contract plus one, or -1 when the lookup
-                ' fails, and it is written into the INSERT as returned. It is read on a separate
+                ' fails, in which case processing stops. It is read on a separate
                 ' connection, one row at a time.
-                strInsertValuesSql = strInsertValuesSql & PF_GetContractRirekiID(objReader("ContractID")) & ", "
+                intRirekiID = PF_GetContractRirekiID(objReader("ContractID"))
+                If intRirekiID = -1 Then
+                    Throw New Exception
+                End If
+                strInsertValuesSql = strInsertValuesSql & intRirekiID & ", "
 
                 strInsertColumSQL = strInsertColumSQL & "AddNewFlg, "
                 strInsertValuesSql = strInsertValuesSql & "1, "
@@ -321,10 +325,11 @@ Partial Public Class FrmChangeSyohin
         Catch ex As Exception
             Return False
         Finally
-            ' This also runs after the early Return True, so the reader and the connection are
+            ' This also runs after the early Return True, so the reader and the connections are
             ' always released.
             Call objDB.GS_DRClose(objReader)
             Call objDB.GS_DBClose()
+            Call objDBW.GS_DBClose()
         End Try
     End Function
 
@@ -369,7 +374,7 @@ Partial Public Class FrmChangeSyohin
             objReader.Read()
 
             ' For example, a highest ID of 3 gives 4.
-            Return objReader("MaxID") + 1
+            Return GS_NullToIIf(objReader("MaxID"), 0) + 1
 
         Catch ex As Exception
             Return -1
