@@ -137,6 +137,7 @@ Partial Public Class FrmChangeSyohin
             ' The reader is closed before its connection.
             Call DBAccess.GS_DRClose(DRead)
             Call DBAccess.GS_DBClose()
+            Call DBAccess2.GS_DBClose()
         End Try
 
     End Function
