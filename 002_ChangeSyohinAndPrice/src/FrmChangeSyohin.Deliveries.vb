@@ -431,6 +431,7 @@ Normal_Lbl:
 
             If objDB.GF_DBReader(strSQL, objDR) = False Then
                 objDB.GS_DBClose()
+                Throw New Exception
             End If
 
             If objDR.HasRows = True Then
@@ -438,10 +439,13 @@ Normal_Lbl:
                     p_intKanriYM = objDR.Item("ManegementYM")
                     Exit While
                 End While
+            Else
+                Throw New Exception
             End If
 
         Catch ex As Exception
             Err.Clear()
+            Throw
         Finally
             objDB.GS_DRClose(objDR)
             objDB.GS_DBClose()
@@ -696,6 +700,7 @@ Public Class clsCsvOutput
         Dim writer As System.IO.StreamWriter = New System.IO.StreamWriter(p_strOutputPath, blnAppend, System.Text.Encoding.GetEncoding("shift-jis"))
         writer.WriteLine(strValue)
         writer.Close()
+        Return True
     End Function
 
     ''' <summary>
