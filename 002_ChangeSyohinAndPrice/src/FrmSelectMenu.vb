@@ -612,9 +612,11 @@ Public Class FrmSelectMenu
         _strSQL = "DELETE FROM TblContractRireki WHERE ClientID Is Null"
         'DB接続
         If _clsDBUpdate.GF_DBOpen = False Then
+            _clsDBUpdate.GS_DBClose()
             Return False
         End If
         If _clsDBUpdate.GF_DBExecute(_strSQL, False) = False Then
+            _clsDBUpdate.GS_DBClose()
             Return False
         End If
         _clsDBUpdate.GS_DBClose()
@@ -920,8 +922,8 @@ Public Class FrmSelectMenu
                     _strSqlUpdate &= " AND ActionID = " & _odrValue("ActionID")
                     _strSqlUpdate &= " AND RirekiID = " & _odrValue("RirekiID")
                     _strSqlUpdate &= " AND AddNewFlg = " & _odrValue("AddNewFlg")
-                    _strSqlUpdate &= " AND PDeliveryStartYMD = " & Mod_Common.GS_NullToIIf(_odrValue("PDeliveryStartYMD"), "Null")
-                    _strSqlUpdate &= " AND DeliveryStartYMD = " & Mod_Common.GS_NullToIIf(_odrValue("DeliveryStartYMD"), "Null")
+                    _strSqlUpdate &= " AND PDeliveryStartYMD " & If(IsDBNull(_odrValue("PDeliveryStartYMD")), "Is Null", "= " & Mod_Common.GS_NullToIIf(_odrValue("PDeliveryStartYMD"), "Null"))
+                    _strSqlUpdate &= " AND DeliveryStartYMD " & If(IsDBNull(_odrValue("DeliveryStartYMD")), "Is Null", "= " & Mod_Common.GS_NullToIIf(_odrValue("DeliveryStartYMD"), "Null"))
                     _strSqlUpdate &= " AND PCNAME = '" & _odrValue("PCNAME").ToString().Replace("'", "''") & "' "
                     If g_strDataSource = "DMC For Access" Then
                         _strSqlUpdate &= " AND ADDDATE = #" & _odrValue("ADDDATE") & "#"
