@@ -1182,6 +1182,7 @@ Public Module Mod_Common
         Dim str As String = ""
 
         fdif.AddExtension = True
+        fdif.FileName = strDefaultFileName
 
         intExtUBound = UBound(enuExtension)
         For intCntAr = 0 To intExtUBound
@@ -1195,9 +1196,9 @@ Public Module Mod_Common
         ' Filters appear in the order of enuExtension, and the first one is selected by default.
         fdif.Filter = str
 
-        fdif.ShowDialog()
-
         ' A cancelled dialog returns an empty string.
+        If fdif.ShowDialog() <> DialogResult.OK Then Return ""
+
         Return fdif.FileName
 
     End Function
@@ -1608,10 +1609,12 @@ Public Module Mod_Common
                         Next
 
                         If intIdx > intHolidayCnt - 1 Then
-                            ' In this month version the Sunday entry itself is moved to the first
-                            ' following free day, keeping its name and flag; a Sunday at month end
-                            ' can move into the next month.
-                            usrHoliday(intCnt).dteHoliday = DateAdd(DateInterval.Day, intLoopCnt, usrHoliday(intCnt).dteHoliday)
+                            ' In this month version too the first following free day is added as a
+                            ' substitute with no name and flag 0; a Sunday at month end can add a
+                            ' day in the next month.
+                            ReDim Preserve usrHoliday(intHolidayCnt)
+                            usrHoliday(intHolidayCnt).dteHoliday = DateAdd(DateInterval.Day, intLoopCnt, usrHoliday(intCnt).dteHoliday)
+                            intHolidayCnt = intHolidayCnt + 1
 
                             Call PS_SortHoliday(usrHoliday, intHolidayCnt)
                             Exit Do
@@ -2516,7 +2519,7 @@ lbl_GF_FieldCheck:
 
                         ' Otherwise it starts the day after the latest closing day, one month
                         ' earlier: MaxSime 20 gives the 21st of the month before ManegementYM.
-                        intFromDay = CStr(Format(DateAdd(DateInterval.Month, -1, GF_IntToDate(dr.Item("ManegementYM") & CStr((CDbl(Format(dr.Item("MaxSime"), "00")) + 1)))), "yyyyMMdd"))
+                        intFromDay = CStr(Format(DateAdd(DateInterval.Month, -1, GF_IntToDate(dr.Item("ManegementYM") & CStr(Format(CDbl(dr.Item("MaxSime")) + 1, "00")))), "yyyyMMdd"))
 
                     End If
 
@@ -3044,6 +3047,7 @@ lbl_GF_ChkExistIniOptionRecord:
         Catch ex As Exception
             Return False
         Finally
+            db.GS_DRClose(odrMst)
             db.GS_DBClose()
         End Try
 
@@ -3104,6 +3108,7 @@ lbl_GF_ChkExistIniOptionRecord:
         Catch ex As Exception
             Return False
         Finally
+            db.GS_DRClose(odrMst)
             db.GS_DBClose()
         End Try
 
