@@ -109,6 +109,7 @@ Public Module basDaityoPublicModule
 
         intYM = intFromYM
 
+        Try
         Do
             'データベースオープン
             If clsDB.GF_DBOpen = False Then Exit Sub
@@ -156,6 +157,9 @@ Public Module basDaityoPublicModule
             intYM = GF_DateToInt(DateAdd(DateInterval.Month, 1, (GF_IntToDate(intYM & "01"))), enuChangeYMD.ChangeYYYYMM)
             clsDB.GS_DBClose()
         Loop
+        Finally
+            Call clsDB.GS_DBClose()
+        End Try
 
     End Sub
 
@@ -856,7 +860,10 @@ Public Module basDaityoPublicModule
 
                 If clsDB.GF_DBOpen() = False Then Return True
 
-                If clsDB.GF_DBReader(strSQL, objRD, CType(-1, CommandBehavior)) = False Then Return True
+                If clsDB.GF_DBReader(strSQL, objRD, CType(-1, CommandBehavior)) = False Then
+                    Call clsDB.GS_DBClose()
+                    Return True
+                End If
 
                 If objRD.HasRows = True Then
                     'レコード読込
@@ -906,7 +913,7 @@ Public Module basDaityoPublicModule
                 Else
                     dteClsDate = CDate(Left(intKanriYM, 4) & "/" & Mid(intKanriYM, 5) & "/01")
                     dteClsDate = DateAdd(DateInterval.Month, -2, dteClsDate) '消去するのは２ヶ月だけ
-                    intKanriYM = Year(dteClsDate) & Format(Month(dteClsDate), "00") & intSimeDay
+                    intKanriYM = Year(dteClsDate) & Format(Month(dteClsDate), "00") & Format(intSimeDay, "00")
                 End If
             Else
                 If intSimeDay >= 30 Then
@@ -916,7 +923,7 @@ Public Module basDaityoPublicModule
                 Else
                     dteClsDate = CDate(Left(intKanriYM, 4) & "/" & Mid(intKanriYM, 5) & "/01")
                     dteClsDate = DateAdd(DateInterval.Month, -12, dteClsDate) '消去するのは１ヶ月-保存期間(12ヶ月)
-                    intKanriYM = Year(dteClsDate) & Format(Month(dteClsDate), "00") & intSimeDay
+                    intKanriYM = Year(dteClsDate) & Format(Month(dteClsDate), "00") & Format(intSimeDay, "00")
                 End If
             End If
 
