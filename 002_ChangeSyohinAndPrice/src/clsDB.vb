@@ -430,12 +430,23 @@ Public Class clsDB
         ' caller's transaction.
         If GF_DBOpen() = False Then Exit Function
 
+        Try
         in_TableName = Replace(in_TableName, "'", "''")
 
-        ' This lookup has no ShopID condition, unlike the UPDATE and the MAX query below. Any row
-        ' for this table and dealer therefore counts as found.
+        ' This lookup uses the same ShopID condition as the UPDATE and the MAX query below.
         strSql = "SELECT IDCount FROM MstNumberManagement WHERE TableName = '" & in_TableName & "'"
         strSql &= " AND HanbaitenID = " & gintHanbaitenId
+        If gstrVersionSeries = "1.6" Then
+            If g_MltiBasedFlg = True Then
+                If g_MltiBasedMasterFlg = True Then
+                    strSql = strSql & " AND ShopID = " & in_ShopID
+                Else
+                    strSql = strSql & " AND ShopID = " & 1
+                End If
+            Else
+                strSql = strSql & " AND ShopID = " & 1
+            End If
+        End If
 
         ' A failed read returns -1.
         If GF_DBReader(strSql, DBReader, CommandBehavior.SingleRow) = False Then Exit Function
@@ -450,7 +461,6 @@ Public Class clsDB
         End If
         GS_DRClose(DBReader)
 
-        Try
             GS_SetTransaction()
 
             If blnRet = True Then
@@ -531,6 +541,7 @@ Public Class clsDB
             ' no-op on this path. If the commit itself fails, p_Transaction is kept and Finally
             ' rolls it back.
             GS_TransactionCommit()
+            If p_Transaction IsNot Nothing Then Exit Try
 
             Return intUpdateCount
 
@@ -629,7 +640,7 @@ Public Class clsDB
             If GF_DBAdapter(in_strSQL, DBTable) = False Then Exit Sub
 
             ' Assumes at least two columns. They are made nullable so the blank row can be added.
-            ' Fewer columns, or member names not in the result, end in the silent Catch with the
+            ' Fewer columns, or member names not in the result, end in the Catch with the
             ' combo unchanged.
             DBTable.Columns(0).AllowDBNull = True
             DBTable.Columns(1).AllowDBNull = True
@@ -660,6 +671,9 @@ Public Class clsDB
 
         Catch ex As Exception
             'ていうか、そもそもココにくんなよ！！
+            GS_OkOnlyCriticalMSG("GS_SetDataCombo にてエラーが発生しました。" & vbNewLine _
+                                  & "エラーNo: " & Err.Number & vbNewLine _
+                                  & "内容: " & Err.Description)
             Err.Clear()
         Finally
             ' Runs on the early exits too, so the connection opened above is always closed.
@@ -722,8 +736,12 @@ Public Class clsDB
             io_Listbox.DataSource = DBTable
 
         Catch ex As Exception
+            GS_OkOnlyCriticalMSG("GS_SetDataListBox にてエラーが発生しました。" & vbNewLine _
+                                  & "エラーNo: " & Err.Number & vbNewLine _
+                                  & "内容: " & Err.Description)
+            Err.Clear()
         Finally
-            ' Closed on every exit; exceptions are swallowed and the list box keeps its previous
+            ' Closed on every exit; exceptions are reported and the list box keeps its previous
             ' binding.
             GS_DBClose()
             DBTable = Nothing
@@ -1420,8 +1438,9 @@ Public Class clsDB
             GS_OkOnlyCriticalMSG("ストアド実行にてエラーが発生しました。" & vbNewLine _
                                                      & "エラーNo: " & Err.Number & vbNewLine _
                                                      & "内容: " & Err.Description)
-            ' Callers receive the inner exception, not ex itself, after the message has been
-            ' shown.
+            ' Callers receive the inner exception, or ex itself when there is none, after the
+            ' message has been shown.
+            If ex.InnerException Is Nothing Then Throw
             Throw ex.InnerException
         End Try
     End Sub
