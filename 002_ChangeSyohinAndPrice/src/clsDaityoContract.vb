@@ -140,7 +140,7 @@ Public Class clsDaityoContract
         End Get
         Set(ByVal Value As String)
             ' The String value goes through CInt, so empty or non-numeric text throws
-            ' InvalidCastException. Syo_ID is written only by PF_Insert.
+            ' InvalidCastException. Syo_ID is written by PF_Insert and PF_Update.
             p_usrChild(p_intDataInx).intSyohinID = CInt(Value)
             p_usrChild(p_intDataInx).blnChangeFlg = True
         End Set
@@ -412,14 +412,13 @@ Public Class clsDaityoContract
             Return p_usrChild(p_intDataInx).blnItemChangeFlg
         End Get
         Set(ByVal Value As Boolean)
-            ' True marks only the current row. False clears rows 0 to the index minus 1 and then
-            ' row 0, so with the index at 2, rows 0 and 1 are cleared while rows 2 and later keep
-            ' their flag. With no rows loaded the loop is empty and the Nothing check keeps row 0
+            ' True marks only the current row. False clears every loaded row and then row 0.
+            ' With no rows loaded the loop is empty and the Nothing check keeps row 0
             ' from being touched.
             If Value = True Then
                 p_usrChild(p_intDataInx).blnItemChangeFlg = Value
             Else
-                For i As Integer = 0 To p_intDataInx - 1
+                For i As Integer = 0 To p_intDataCnt - 1
                     p_usrChild(i).blnItemChangeFlg = Value
                 Next
                 If p_usrChild Is Nothing = False Then
@@ -2388,13 +2387,15 @@ Public Class clsDaityoContract
     ''' <remarks></remarks>
     Private Function PF_Update(ByVal clsDB As clsDB,
                                ByVal intContractInx As Integer, ByVal intShopID As Integer) As String
-        ' The SET list covers pattern, holiday type, weekday counts, price, dates, employee and
-        ' spot item count. Product, spot flag and spot date are not in it, so changes to those on
+        ' The SET list covers product, pattern, holiday type, weekday counts, price, dates,
+        ' employee, spot date and spot item count. The spot flag is not in it, so changes to it on
         ' a saved contract are not written by this statement.
         Dim strSQL As String
         Dim intInx As Integer
         intInx = intContractInx
         strSQL = "UPDATE TblContract SET"
+        strSQL = strSQL _
+                 & " Syo_ID = " & p_usrChild(intInx).intSyohinID & ", "
         strSQL = strSQL _
                  & " DeliveryTypeID = " & p_usrChild(intInx).intPattern & ", "
         strSQL = strSQL _
@@ -2427,6 +2428,8 @@ Public Class clsDaityoContract
                  & " DeliveryStopEndYMD = " & GF_DateToInt(p_usrChild(intInx).dteRestEndYMD, enuChangeYMD.ChangeYYYYMMDD) & ","
         strSQL = strSQL _
                  & " EmployeeID = " & p_usrChild(intInx).intEmployeeID & ","
+        strSQL = strSQL _
+                 & " SpotYMD = " & GF_DateToInt(p_usrChild(intInx).dteSpotYMD, enuChangeYMD.ChangeYYYYMMDD) & ","
         strSQL = strSQL _
                  & " SpotItemCnt = " & p_usrChild(intInx).intItemCnt & ", "
         strSQL = strSQL _
@@ -2585,6 +2588,7 @@ Public Class clsDaityoContract
                     strSQL = strSQL & " AND (Emp_ShopID = 1 OR Emp_ShopID Is Null) "
                 End If
             End If
+            strSQL = strSQL & " AND V_GetContract.HanbaitenID = " & gintHanbaitenId
 
             strSQL = strSQL & " ORDER BY DeliveryEndYMD, SpotFlg, Syo_SortNo, DeliveryStartYMD DESC, SpotYMD DESC"
         End If
@@ -2607,7 +2611,7 @@ Public Class clsDaityoContract
                     .p_usrChild(p_intDataInx).intContractID = GS_NullToIIf(drDBREAD("ContractID"), 0)
                     .p_usrChild(p_intDataInx).intSyohinID = GS_NullToIIf(drDBREAD("Syo_ID"), 0)
                     .p_usrChild(p_intDataInx).strSyohinCD = GS_NullToIIf(drDBREAD("Syo_CD"), 0)
-                    .p_usrChild(p_intDataInx).intSyohinEdaID = GS_NullToIIf(drDBREAD("Syo_ID"), 0)
+                    .p_usrChild(p_intDataInx).intSyohinEdaID = GS_NullToIIf(drDBREAD("Syo_EdaID"), 0)
                     .p_usrChild(p_intDataInx).strSyohinEdaCD = GS_NullToIIf(drDBREAD("Branch_CD"), "")
                     .p_usrChild(p_intDataInx).intRecordID = GS_NullToIIf(drDBREAD("Syo_Record_ID"), 0)
                     '課税区分対応による追加 2016/06/02
@@ -2737,7 +2741,7 @@ Public Class clsDaityoContract
                     .p_usrChild(p_intDataInx).intContractID = GS_NullToIIf(drDBREAD("ContractID"), 0)
                     .p_usrChild(p_intDataInx).intSyohinID = GS_NullToIIf(drDBREAD("Syo_ID"), 0)
                     .p_usrChild(p_intDataInx).strSyohinCD = GS_NullToIIf(drDBREAD("Syo_CD"), 0)
-                    .p_usrChild(p_intDataInx).intSyohinEdaID = GS_NullToIIf(drDBREAD("Syo_ID"), 0)
+                    .p_usrChild(p_intDataInx).intSyohinEdaID = GS_NullToIIf(drDBREAD("Syo_EdaID"), 0)
                     .p_usrChild(p_intDataInx).strSyohinEdaCD = GS_NullToIIf(drDBREAD("Branch_CD"), "")
                     .p_usrChild(p_intDataInx).intRecordID = GS_NullToIIf(drDBREAD("Syo_Record_ID"), 0)
                     '課税区分対応による追加 2016/06/02
@@ -3115,12 +3119,14 @@ Public Class clsDaityoContract
             clsDB.GS_DBClose()
             Return 0
         End If
-        Do While drDBREAD.Read
-            intReturnYMD = drDBREAD("DeliveryStartYMD")
-        Loop
-
-        clsDB.GS_DRClose(drDBREAD)
-        clsDB.GS_DBClose()
+        Try
+            Do While drDBREAD.Read
+                intReturnYMD = drDBREAD("DeliveryStartYMD")
+            Loop
+        Finally
+            clsDB.GS_DRClose(drDBREAD)
+            clsDB.GS_DBClose()
+        End Try
 
         Return intReturnYMD
     End Function
