@@ -1897,6 +1897,7 @@ Public Class clsDaityoContractRireki
                     .intActionID = CType(GS_NullToIIf(objDRRirekiInfo.Item("ActionID"), CON_DAITYOU_ROCKZERO), Integer)
 
                     .strPattern = GS_NullToIIf(objDRRirekiInfo.Item("PDeliveryTypeID"), "0")       'パターン
+                    .strPatternData = GS_NullToIIf(objDRRirekiInfo.Item("PDeliveryTypeData"), "")  'パターンデータ
 
                     .intMon = GS_NullToIIf(objDRRirekiInfo.Item("PMon"), CON_DAITYOU_ROCKZERO)
                     .intTue = GS_NullToIIf(objDRRirekiInfo.Item("PTue"), CON_DAITYOU_ROCKZERO)
@@ -2519,6 +2520,10 @@ Public Class clsDaityoContractRireki
 
         ' Runs after the Finally has closed the connection used for the contract list. Each
         ' contract then opens its own connection.
+        If p_usrDailyContract Is Nothing Then
+            Exit Sub
+        End If
+
         For intLoopInx = CON_DAITYOU_ROCKZERO To p_usrDailyContract.Length - 1
 
             PS_GetSelectDayDate(p_usrDailyContract(intLoopInx).intContractID, intShopID)
