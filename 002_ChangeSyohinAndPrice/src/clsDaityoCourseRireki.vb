@@ -441,9 +441,10 @@ Public Class clsDaityoCourseRireki
         ' CourseRirekiID comes first. Callers that step through the list see this order.
         strSql &= " ORDER BY DeliveryCourseKBN, CourseRirekiID DESC"
 
-        ' A failed open, a failed read or any exception leaves the method silently. Whatever
-        ' rows were already loaded stay, so callers cannot tell a failure from an empty
+        ' A failed open, a failed read or any exception leaves the method silently. Earlier
+        ' rows are cleared first, so callers cannot tell a failure from an empty
         ' history.
+        PS_InitLog()
         Try
             'DB Open
             If clsDB.GF_DBOpen() = False Then
@@ -457,8 +458,7 @@ Public Class clsDaityoCourseRireki
             End If
 
             ' Add moves the cursor to each new row, so after loading it rests on the last row.
-            ' Call FirstData before reading. Rows are appended after any entries already held,
-            ' because nothing here clears them.
+            ' Call FirstData before reading. Entries held before this call were cleared above.
             Do Until Not rdData.Read()
                 '履歴情報の取得件数分ループ処理を行う
 
