@@ -277,7 +277,18 @@ Partial Public Class clsDaityoLower
     Public Sub DeleteNohin(ByVal intContractID As Integer, ByVal intYMD As Integer)
         Dim ii As Integer
         Dim kk As Integer = PF_IDSearch(intContractID)
-        Dim KD As Integer = PF_DaySearch(intYMD)
+        Dim KD As Integer = -1
+
+        For ii = 0 To p_usrContract(kk).intDataCnt - 1
+            If p_usrContract(kk).usrDaily(ii).intYmd = intYMD Then
+                KD = ii
+                Exit For
+            End If
+        Next
+
+        If KD = -1 Then
+            Throw New ArgumentException
+        End If
 
         'キャンセロール
         If p_usrContract(kk).usrDaily(KD).intNohinID > 0 Then
