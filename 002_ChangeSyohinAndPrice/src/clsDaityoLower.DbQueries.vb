@@ -15,12 +15,12 @@ Partial Public Class clsDaityoLower
 
     Private Function PF_UpdateSqlServer(ByVal intContractInx As Integer, ByVal intDailyInx As Integer, ByVal clsDBInfo As clsDB, ByVal intShopID As Integer) As String  '物販請求varDailyIに対応した日計をDBに登録
 
-        ' The 1.6 series procedure takes the extra shop placeholders. Placeholders are bound by
+        ' The 1.6 series procedure takes the extra shop placeholder. Placeholders are bound by
         ' position, so @intShopID must stay the last parameter set.
         If gstrVersionSeries = "1.6" Then
             clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_NohinUpdate(?,?,?,?,?,?,?,?,?,?,?,?,?,?)}")
         Else
-            clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_NohinUpdate(?,?,?,?,?,?,?,?,?,?,?,?)}")
+            clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_NohinUpdate(?,?,?,?,?,?,?,?,?,?,?,?,?)}")
         End If
 
         With p_usrContract(intContractInx).usrDaily(intDailyInx)
@@ -136,7 +136,8 @@ Partial Public Class clsDaityoLower
         If g_strDataSource = "DMC For Access" Then
             strSQL = "SELECT ContractID, NohinID, SyohinID, MstMaxSyohin.Syo_Record_ID AS SyohinRecordID, SeikyuSime, UriageYm, Ymd, DeliveryID,"
             strSQL = strSQL & " ItemCnt, ItemUnit, PItemCnt, PItemUnit, Syo_NickName, MstMaxSyohin.Bra_TaxKubun, DoubleDeliveryFLG, WeekDay,"
-            strSQL = strSQL & " MstMaxSyohin.Syo_CD, MstMaxSyohin.Branch_CD, MstMaxSyohin.Syo_EdaID"
+            strSQL = strSQL & " MstMaxSyohin.Syo_CD, MstMaxSyohin.Branch_CD, MstMaxSyohin.Syo_EdaID,"
+            strSQL = strSQL & " MstMaxSyohin.Bra_ReducedTaxRate, MstMaxSyohin.Bra_BillPrintOn"
             strSQL = strSQL & " FROM TblNohin INNER JOIN  MstSyohin AS MstMaxSyohin"
             strSQL = strSQL & " ON TblNohin.SyohinID = MstMaxSyohin.Syo_ID"
             strSQL = strSQL & " AND TblNohin.HanbaitenID = MstMaxSyohin.HanbaitenID"
