@@ -103,9 +103,9 @@ Partial Public Class clsDaityoLower
 			Loop 
 			
 		Catch ex As Exception
-			' Any error ends the read quietly. Contracts and days loaded before the error stay in
-			' memory.
-			Err.Clear()
+			' Any error ends the read and is passed on to the caller. Contracts and days loaded
+			' before the error stay in memory.
+			Throw
 		Finally
 			Call clsDB.GS_DRClose(WW_drNohin)
 			Call clsDB.GS_DBClose()
@@ -388,6 +388,7 @@ METHOD_EXIT:
 		Dim WW_dteDateE As Date
 		
 		WW_intIndex = PF_IDSearch(clsContract.ContractID)
+		If WW_intIndex = -1 Then Exit Sub
 		
 		' Only the day matching the spot date is updated. A zero quantity leaves that day as it
 		' was.
