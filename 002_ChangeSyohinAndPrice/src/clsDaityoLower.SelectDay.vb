@@ -539,6 +539,8 @@ Partial Public Class clsDaityoLower
                     ' For example, with PDeliveryEndYMD 10 and DeliveryStartYMD 14, days 10 to 13
                     ' return False and day 14 passes.
                     If WR_ContractRireki("PDeliveryEndYMD") <= intSelectDay And WR_ContractRireki("DeliveryStartYMD") > intSelectDay Then
+                        clsDBInfo.GS_DRClose(WR_ContractRireki)
+                        clsDBInfo.GS_DBClose()
                         Return False
                     End If
                 End If
