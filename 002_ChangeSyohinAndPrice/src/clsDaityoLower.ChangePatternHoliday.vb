@@ -34,6 +34,7 @@ Partial Public Class clsDaityoLower
         Dim tempWeek As WeekPattern
 
         Dim blnChange As Boolean
+        Dim blnGatherErr As Boolean
 
         Dim dtYMD As Date
 
@@ -420,6 +421,8 @@ SkipAddAll:
                         ' skipped.
                         If intChangeNewCnt = 0 Then GoTo SkipHolidaySet
 
+                        blnGatherErr = False
+
                         Try
 
                             '翌日に配達する
@@ -448,8 +451,10 @@ SkipAddAll:
                             ' Only on the first check is a holiday with no target reported. Its
                             ' date is added to strMSG, and the branch below leaves the count on
                             ' the holiday itself.
-                            If blnChange = False And blnFirstCheck Then
-                                strMSG = strMSG & "[ " & VB.Format(dtYMD, "yyyy年MM月dd日") & " ]" & vbNewLine
+                            If blnChange = False Then
+                                If blnFirstCheck Then
+                                    strMSG = strMSG & "[ " & VB.Format(dtYMD, "yyyy年MM月dd日") & " ]" & vbNewLine
+                                End If
                                 GoTo SkipPattern2
                             End If
 
@@ -473,7 +478,7 @@ SkipAddAll:
                                     p_usrContract(i).usrDaily(n).intDoubleDeliveryFLG = enuDoubleDelivery.GatherAdd
 
                                 End If
-                            ElseIf clsContractRireki.GF_GetRirekiRestInfo(p_usrContract(p_intDataInx).usrDaily(i).intYmd, 0) Then
+                            ElseIf clsContractRireki.GF_GetRirekiRestInfo(p_usrContract(i).usrDaily(n).intYmd, 0) Then
                                 '休止中なので合計しません
 
                                 '集合するときに休止なら実個数に加算する必要はなく
@@ -493,6 +498,8 @@ SkipAddAll:
                             p_usrContract(i).usrDaily(n).blnChangeFLG = True
                             p_usrContract(i).usrDaily(n).blnDeleteFLG = False
                         Catch ex As Exception
+                            blnChange = False
+                            blnGatherErr = True
                         End Try
 
 SkipPattern2:
@@ -516,8 +523,8 @@ SkipPattern2:
 
                         ' The holiday is zeroed when its count was gathered onto an earlier day.
                         ' It is also zeroed on every call that is not a first check, whether or
-                        ' not a target was found.
-                        If blnChange Or blnFirstCheck = False Then
+                        ' not a target was found, unless the gathering ended in an error.
+                        If blnChange Or (blnFirstCheck = False And blnGatherErr = False) Then
                             '前日の個数に加算した場合、または初回チェックでない場合は
                             '休日当日は個数0になる
 
