@@ -592,7 +592,7 @@ LabelError1:
                     Continue Do
                 End If
             Else
-                If clsContractRireki.GF_GetRirekiRestInfo(GF_DateToInt(dteTarget, Mod_Const.enuChangeYMD.ChangeYYYYMMDD), 0) Then
+                If clsContractRireki.GF_GetRirekiRestInfo(GF_DateToInt(dteEndYMD, Mod_Const.enuChangeYMD.ChangeYYYYMMDD), 0) Then
                     '日時を　1日上げる
                     If intHolidayType = 2 Then
                         dteEndYMD = Microsoft.VisualBasic.DateAdd(DateInterval.Day, 1, dteEndYMD)
@@ -637,7 +637,7 @@ LabelError1:
                         dblItemCnt = PF_AnotherWeek(dteEndYMD, clsContract, 1, clsContractRireki)
                     Case 3
                         '予約週
-                        dblItemCnt = PF_ReservedWeek(dteEndYMD, clsContract, dteStartYMD, Nothing)
+                        dblItemCnt = PF_ReservedWeek(dteEndYMD, clsContract, dteStartYMD, clsContractRireki)
                     Case 4
                         '第２週
                         dblItemCnt = PF_AnotherWeek(dteEndYMD, clsContract, 2, clsContractRireki)
