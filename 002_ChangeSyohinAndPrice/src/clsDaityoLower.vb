@@ -525,17 +525,19 @@ Partial Public Class clsDaityoLower
 
             Next
 
-            ' Any exception from the end-date lookup or from PF_ALLDelete, including a failed
-            ' database delete, is swallowed here, so Save carries on with the next contract.
+            ' Any exception from the end-date lookup is swallowed here, so Save carries on with
+            ' the next contract; a failure in PF_ALLDelete is passed on to the caller.
+            Dim blnDeleting As Boolean = False
             Try
                 '契約情報の終了日付がセットされている場合伝票情報のデータを削除する
                 clsContract.SetKeyID(p_usrContract(i).intContractID)
                 If clsContract.EndYMD(CStr(p_usrContract(i).intContractID)) <> Nothing Then
                     ' With ">=", records dated on the contract's end date itself are deleted as
                     ' well as later ones.
+                    blnDeleting = True
                     Call PF_ALLDelete(i, clsContract.EndYMD(CStr(p_usrContract(i).intContractID)), clsDBInfo, ">=", intShopID)
                 End If
-            Catch ex As Exception
+            Catch ex As Exception When Not blnDeleting
                 Err.Clear()
             End Try
 
@@ -582,7 +584,7 @@ Partial Public Class clsDaityoLower
             If gstrVersionSeries = "1.6" Then
                 clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_EndDateDeleteNohin(?,?,?,?,?,?)}")
             Else
-                clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_EndDateDeleteNohin(?,?,?)}")
+                clsDBInfo.GS_StartTranStoredProcedure("{CALL ST_EndDateDeleteNohin(?,?,?,?,?)}")
             End If
             clsDBInfo.GS_SetParameters("@ContractID", p_usrContract(intContractInx).intContractID)
             If gstrVersionSeries = "1.6" Then
