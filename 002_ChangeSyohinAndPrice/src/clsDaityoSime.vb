@@ -713,7 +713,7 @@ Public Class clsDaityoSime
 					dteStart = CDate(Year(dteStart) & "/" & Month(dteStart) & "/" & intNewSime)
 					dteStart = DateAdd(DateInterval.Day, 1, dteStart)
 				End If
-				p_usrContractGroup(p_intDataInx).dteSimeStartYM = dteStart
+				p_usrContractGroup(p_intDataInx).dteSimeStartYM = CDate(PF_GetUriageYM(dteStart, intNewSime))
 				p_usrContractGroup(p_intDataInx).dteDetailStartYMD = dteStart
 				p_usrContractGroup(p_intDataInx).blnChangeFlg = True
 				Return blnPrev
@@ -755,7 +755,7 @@ Public Class clsDaityoSime
 			p_usrContractGroup(p_intDataInx).blnChangeFlg = True
 			Return blnPrev
 		Catch ex As Exception
-
+			Throw
 		End Try
 	End Function
 
@@ -794,7 +794,9 @@ Public Class clsDaityoSime
 		End If
 		If p_intDataCnt = 1 Then
 			dteWork = CDate(Format(DateAdd(DateInterval.Month, -1, dteNextStartYM), "yyyy/MM"))
-			dteWork = CDate(CStr(dteWork) & "/" & p_usrContractGroup(p_intDataInx).intSeikyuSime)
+			If p_usrContractGroup(p_intDataInx).intSeikyuSime < 30 Then
+				dteWork = CDate(Format(dteWork, "yyyy/MM") & "/" & p_usrContractGroup(p_intDataInx).intSeikyuSime)
+			End If
 			p_usrContractGroup(p_intDataInx).dteSimeEndYM = dteWork
 			p_usrContractGroup(p_intDataInx).blnChangeFlg = True
 		End If
@@ -1070,6 +1072,7 @@ Public Class clsDaityoSime
 						End With
 					End If
 				Loop
+				clsDBInfo.GS_DRClose(dtrClass)
 
 			Else ' HasRows=False
 				clsDBInfo.GS_DRClose(dtrClass)
