@@ -528,6 +528,7 @@ Public Class clsKozaManage
         Dim sRed As System.IO.StreamReader = New System.IO.StreamReader(strResFileName, System.Text.Encoding.GetEncoding("shift_jis"))
         Dim strWork1 As String = Nothing
         Dim ExeFlg As Boolean = False
+        Dim blnExited As Boolean = False
 
         Try
             lngRtnCode = Shell(strExeName, vbNormalFocus)
@@ -537,6 +538,9 @@ Public Class clsKozaManage
 
             '終了待ち
             While (True)
+                ' The process state is taken before reading, so a status written just before the
+                ' tool exits is still read on this pass.
+                blnExited = Not PF_IsProcessRunning(lngRtnCode)
                 ' The file is closed and reopened on every pass so that each read starts from the
                 ' top of whatever the tool has written so far.
                 sRed.Close()
@@ -553,6 +557,7 @@ Public Class clsKozaManage
                     End If
                 End If
                 sRed.Close()
+                If blnExited Then Exit While
                 Sleep(1000)
                 System.Windows.Forms.Application.DoEvents()
 
@@ -566,6 +571,16 @@ Public Class clsKozaManage
             sRed.Close()
         End Try
         Return ExeFlg
+    End Function
+
+    Private Function PF_IsProcessRunning(ByVal lngProcessId As Long) As Boolean
+        Try
+            Using proc As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(CInt(lngProcessId))
+                Return Not proc.HasExited
+            End Using
+        Catch ex As ArgumentException
+            Return False
+        End Try
     End Function
 
     ''' <summary>
