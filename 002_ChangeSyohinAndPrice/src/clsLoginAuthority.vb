@@ -1280,9 +1280,9 @@ Public Class clsLoginAuthority
 
             strSQL = " SELECT AuthorityID "
             strSQL = strSQL & "  FROM TblLoginInfo"
-            ' Rows are matched by shop and employee only, so login rows under any HanbaitenID
-            ' count.
-            strSQL = strSQL & " WHERE ShopID = " & in_intShopID
+            ' Rows are matched by HanbaitenID, shop and employee.
+            strSQL = strSQL & " WHERE HanbaitenID = " & gintHanbaitenId
+            strSQL = strSQL & "   AND ShopID = " & in_intShopID
             strSQL = strSQL & "   AND EmpID = " & in_intEmpID
 
             If (clsDB.GF_DBOpen = False) Then
@@ -1524,9 +1524,9 @@ Public Class clsLoginAuthority
             strSQL = " SELECT Emp_ShopID, AuthorityID "
             strSQL = strSQL & "  FROM MstEmployee "
             strSQL = strSQL & " WHERE HanbaitenID = " & gintHanbaitenId
-            ' Employees are left out by Emp_ID alone. An employee with the same ID in another shop
-            ' is therefore also excluded.
-            strSQL = strSQL & "   AND Emp_ID <> " & in_intEmpID
+            ' Only this employee, identified by shop and Emp_ID, is left out. An employee with the
+            ' same ID in another shop is still included.
+            strSQL = strSQL & "   AND NOT (Emp_ShopID = " & in_intShopID & " AND Emp_ID = " & in_intEmpID & ") "
             strSQL = strSQL & "   AND DEL_FLG = 0 "
             ' GROUP BY returns each distinct shop and authority pair once, so each pair is looked
             ' up only once.
