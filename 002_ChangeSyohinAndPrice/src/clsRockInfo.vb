@@ -348,8 +348,11 @@ Public Class clsRockInfo
 				NowRockInfo.strAddDate = or_reader.Item("ADDDATE")                      '登録日
 				NowRockInfo.intAuthorityID = or_reader.Item("AuthorityID")              '権限ID
 				NowRockInfo.intUpdateJudge = or_reader.Item("UpdateJudge")              'データ更新可能個所番号
-                ' A blank code is filled from TblClient by Info.intClientID.
+                ' A blank code is filled from TblClient by the lock's client ID.
                 If Trim(NowRockInfo.strClientCD) = "" Then
+                    Info.intClientID = NowRockInfo.intClientID
+                    Info.strClientCD = ""
+                    Info.strClientName = ""
                     If (GetClientIDtoCD(Info) = False) Then Return False
                     NowRockInfo.strClientCD = Info.strClientCD
                     NowRockInfo.strClientName = Info.strClientName
@@ -721,11 +724,12 @@ Public Class clsRockInfo
 		Try
 
 			' UpdateJudge is set to the operation's ProcType value on ledger edit locks.
-			' TblRockInfo itself is filtered by neither HanbaitenId nor PC. For types other than
-			' those below, every ledger edit lock row is marked. GetRockInfo then reports marked
-			' ledger locks as blocking.
+			' TblRockInfo itself is filtered by HanbaitenId but not by PC. For types other than
+			' those below, every ledger edit lock row of this HanbaitenId is marked. GetRockInfo
+			' then reports marked ledger locks as blocking.
 			strSQL = "UPDATE TblRockInfo SET UpdateJudge = " & in_enmProcTypeID
 			strSQL = strSQL & " WHERE ProcType_ID = " & clsRockInfo.ProcType.Daityo
+			strSQL = strSQL & " AND HanbaitenId = " & gintHanbaitenId
 			If in_enmProcTypeID = clsRockInfo.ProcType.HaitatsuCourseChange_Org Or in_enmProcTypeID = clsRockInfo.ProcType.HaitatsuCourseChange_For Then
 				' in_intDeliveryID is used only for route changes, in_intCK_ID only for account
 				' transfer jobs, and in_intSeikyuYM only for request creation.
