@@ -174,6 +174,7 @@ Public Class cls_Nyukin_cmn
                 clsDB2.GS_DBClose()
             Loop
         Catch ex As Exception
+            Return False
         Finally
             clsDBInfo.GS_DRClose(DBReader)
             clsDB2.GS_DBClose()
@@ -537,9 +538,16 @@ Public Class cls_Nyukin_cmn
 
         '削除する入金情報の特定キーを指定して削除
         strSql = "Delete From TblNyukin "
-        ' Matches on HanbaitenId, UriageYm and NyukinNo. The row is removed outright rather than
+        ' Matches on HanbaitenId, Shop_ID, UriageYm and NyukinNo. The row is removed outright rather than
         ' flagged with DEL_FLG.
         strSql = strSql & "Where HanbaitenId = " & gintHanbaitenId & " "
+        If gstrVersionSeries = "1.6" Then
+            If g_MltiBasedFlg Then
+                strSql = strSql & "AND Shop_ID = " & sttValue.intShop_ID & " "
+            Else
+                strSql = strSql & "AND Shop_ID = 1 "
+            End If
+        End If
         strSql = strSql & "And UriageYm = " & sttValue.intUriageYm & " "
         strSql = strSql & "And NyukinNo = " & sttValue.intNyukinNo & " "
 
