@@ -66,8 +66,8 @@ Partial Public Class FrmChangePrice
 
             io_Combo.DataSource = DT
         Catch ex As Exception
-            ' Any error is dropped here, and the combo box then has no data source.
-            Err.Clear()
+            ' The error is shown to the user, and the combo box then has no data source.
+            Call GS_OkOnlyExclamationMSG(ex.Message & vbNewLine & "が発生しました。" & vbNewLine & "処理中にエラーが発生しました。" & vbNewLine & "申し訳ありませんが画面はそのままで（株）サンプルシステムまでご連絡ください。")
         Finally
             DB.GS_DBClose()
             ' This only clears the local variable. The combo box still holds the table through
@@ -455,6 +455,8 @@ Partial Public Class FrmChangePrice
                                  & "　(日曜、祝日、年末年始は除きます)")
             Exit Function
         End If
+
+        clsDB.GS_DBClose()
 
         blnTemp = True
 
