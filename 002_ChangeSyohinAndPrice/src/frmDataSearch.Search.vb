@@ -124,7 +124,7 @@ Partial Public Class frmDataSearch
                 strColumnName = COLUMN_SYO_PARENT_ID
                 '----- 選択されている行を検索する -----
                 For Each r_dgv As DataGridViewCell In dtgDaityo.SelectedCells
-                    strKeyID = dtgDaityo(strColumnName, r_dgv.RowIndex).Value
+                    strKeyID = GS_NullToIIf(dtgDaityo(strColumnName, r_dgv.RowIndex).Value, "")
                     Exit For
                 Next r_dgv
 

@@ -120,7 +120,7 @@ Partial Public Class frmDataSearchXGA
             Case "MstSyohin"
                 strColumnName = COLUMN_SYO_PARENT_ID
                 For Each objDataGridViewCell In dtgDaityo.SelectedCells
-                    strCDTemp = dtgDaityo.Item(strColumnName, objDataGridViewCell.RowIndex).Value
+                    strCDTemp = GS_NullToIIf(dtgDaityo.Item(strColumnName, objDataGridViewCell.RowIndex).Value, "")
                     Exit For
                 Next
                 strTemp = strCDTemp
