@@ -494,6 +494,7 @@ Partial Public Class frmDataSearch
                    cmbSearchWay.Focused = False And
                    cboAssortName.Focused = False And
                    cboSupplierName.Focused = False And
+                   cboSBunruiName.Focused = False And
                    cmbTaxKubun.Focused = False Then
                     PS_KeyDown()
                 End If
@@ -502,6 +503,7 @@ Partial Public Class frmDataSearch
                    cmbSearchWay.Focused = False And
                    cboAssortName.Focused = False And
                    cboSupplierName.Focused = False And
+                   cboSBunruiName.Focused = False And
                    cmbTaxKubun.Focused = False Then
                     PS_KeyUP()
                 End If

@@ -536,7 +536,7 @@ Partial Public Class frmDataSearchXGA
             Case Keys.Down
 
                 'グリッド、コンボボックス両方から、かつ最終行要の処理
-                If dtgDaityo.Focused = False And cmbSearchWay.Focused = False And cboAssortName.Focused = False And cboSupplierName.Focused = False And cmbTaxKubun.Focused = False Then
+                If dtgDaityo.Focused = False And cmbSearchWay.Focused = False And cboAssortName.Focused = False And cboSupplierName.Focused = False And cboSBunruiName.Focused = False And cmbTaxKubun.Focused = False Then
                     PS_KeyDown()
 
                 End If
@@ -544,7 +544,7 @@ Partial Public Class frmDataSearchXGA
             Case Keys.Up
 
                 'グリッド、コンボボックス両方から、かつ最終行要の処理
-                If dtgDaityo.Focused = False And cmbSearchWay.Focused = False And cboAssortName.Focused = False And cboSupplierName.Focused = False And cmbTaxKubun.Focused = False Then
+                If dtgDaityo.Focused = False And cmbSearchWay.Focused = False And cboAssortName.Focused = False And cboSupplierName.Focused = False And cboSBunruiName.Focused = False And cmbTaxKubun.Focused = False Then
                     'テーブルのカレント移動処理
                     PS_KeyUP()
 
