@@ -1011,7 +1011,11 @@ Public Class frmOutputCSV
         Select Case strCtrlName
             Case "txt_SyohinCD"
                 ''対象商品エリア
-                Mtxt_ChangeYMD_S.Focus()                                                        ''基準年月日へ
+                If g_MltiBasedFlg = True Then
+                    Mtxt_ChangeYMD_M.Focus()                                                    ''基準年月日へ
+                Else
+                    Mtxt_ChangeYMD_S.Focus()                                                    ''基準年月日へ
+                End If
             Case "txt_ShopCD"
                 btn_F9.Focus()     ''プレビューへ
             Case "txt_BranchCD"
