@@ -1063,19 +1063,20 @@ Gassan_Destroy:
                 Exit Function
             End If
 
-            ' Sum over no rows still returns one row of NULLs. Assigning DBNull to a Decimal field
-            ' then throws, the Catch swallows it, and the function returns True with sttGassan
-            ' left at its incoming values.
-            sttGassan.decMoney = rsDB.Item("SeikyuGaku_Sum")
-            sttGassan.decUriage = rsDB.Item("UriageGaku_Sum")
-            sttGassan.decTax = rsDB.Item("Tax_Sum")
-            sttGassan.decTaxIn = rsDB.Item("TaxIn_Sum")
-            sttGassan.decTaxOut = rsDB.Item("TaxOut_Sum")
-            sttGassan.decZenkuri = rsDB.Item("ZenKuri_Sum")
-            sttGassan.decUriageOrg = rsDB.Item("BeforeUriageGaku_Sum")
+            ' Sum over no rows still returns one row of NULLs, read as 0. Any other error makes the
+            ' Catch return False.
+            sttGassan.decMoney = GS_NullToIIf(rsDB.Item("SeikyuGaku_Sum"), 0)
+            sttGassan.decUriage = GS_NullToIIf(rsDB.Item("UriageGaku_Sum"), 0)
+            sttGassan.decTax = GS_NullToIIf(rsDB.Item("Tax_Sum"), 0)
+            sttGassan.decTaxIn = GS_NullToIIf(rsDB.Item("TaxIn_Sum"), 0)
+            sttGassan.decTaxOut = GS_NullToIIf(rsDB.Item("TaxOut_Sum"), 0)
+            sttGassan.decZenkuri = GS_NullToIIf(rsDB.Item("ZenKuri_Sum"), 0)
+            sttGassan.decUriageOrg = GS_NullToIIf(rsDB.Item("BeforeUriageGaku_Sum"), 0)
         Catch ex As Exception
             'エラーの場合、なにもせず終わる
+            Exit Function
         Finally
+            clsDBInfo.GS_DRClose(rsDB)
 
         End Try
 
@@ -1363,7 +1364,7 @@ Gassan_Destroy:
         blnHitai = False
         blnShotai = False
         blnRate = False
-        GFBln_SeikyuCalc = True
+        GFBln_SeikyuCalc = False
 
         'GFBln_Calc用の初期化
         sttResult.decMoney = 0
@@ -1919,6 +1920,8 @@ Gassan_Destroy:
 
         clsTaxInfo = Nothing
 
+        GFBln_SeikyuCalc = True
+
     End Function
 #Region "入金額分譲価格変更用"
     Public Function GetSeikyuGaku(ByVal intClientID As Integer, _
@@ -2016,6 +2019,7 @@ Gassan_Destroy:
             intResultZenKuri = CType(GS_NullToIIf(readDB.Item("ZenKuri"), 0), Integer)
 
         Catch ex As Exception
+            Exit Function
         Finally
             clsDBInfo.GS_DRClose(readDB)
             clsDBInfo.GS_DBClose()
@@ -2088,6 +2092,7 @@ Gassan_Destroy:
             intResultSeikyuGaku = CType(GS_NullToIIf(readDB.Item("SeikyuGaku"), 0), Integer)
 
         Catch ex As Exception
+            Exit Function
         Finally
             clsDBInfo.GS_DRClose(readDB)
             clsDBInfo.GS_DBClose()
@@ -2261,7 +2266,7 @@ Exit_Function:
         out_TaxKbn = 0
         '-入会月ポイントチェック（新規）------------------------------
         If GF_TableCheck("MstShopStandby") Then
-            If GF_GetShopStandby_DataCheck(5, 1, 1, blnRetStandbyFLG) Then
+            If GF_GetShopStandby_DataCheck(5, 1, in_ShopID, blnRetStandbyFLG) Then
                 If blnRetStandbyFLG Then
                     blnPointGetStandbyFLG = False
                 Else
