@@ -116,6 +116,7 @@ Public Class SVTabControl
 
         '後始末
         b.Dispose()
+        sf.Dispose()
         ' New brushes are made on every draw, so both must be disposed here to release their GDI
         ' handles.
         backb.Dispose()
