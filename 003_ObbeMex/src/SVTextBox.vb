@@ -192,7 +192,9 @@ Public Class SVTextBox
            pflgLimitNumericFlg = EntryStyle.MinusDecimalWithComma Then
             ' Commas are stripped while editing, so that KeyPress sees only digits, sign and
             ' point. For example, "1,234.50" becomes "1234.50".
+            Dim lblnModified As Boolean = MyBase.Modified
             Me.Text = PF_KanmaFormat(2, Me.Text)
+            MyBase.Modified = lblnModified
         End If
 
         '20131004 追加 Start

@@ -22,6 +22,10 @@ Public Class TextBoxTests
             Assert.Equal("1234567", txt.Text)
             Assert.Equal("1234567", txt.SelectedText)
             Assert.Equal(Color.OrangeRed, txt.ForeColor)
+            ' 打たずに再び離れても、前の変更は変更のまま
+            nextBox.Focus()
+            Application.DoEvents()
+            Assert.True(txt.Modified)
         End Using
     End Sub
 
