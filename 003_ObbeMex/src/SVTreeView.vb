@@ -52,6 +52,9 @@ Public Class SVTreeView
             ' If BeforeCheck has already set the flag for this click, the box has been toggled, so
             ' the manual toggle is skipped. A click on the label does not set the flag and toggles
             ' here.
+            If Me.HitTest(e.Location).Location = TreeViewHitTestLocations.PlusMinus Then
+                Exit Sub
+            End If
             If pflgCheck = False Then
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     '左クリック時 すでにチェックしてあればアンチェック 逆の場合チェック

@@ -39,6 +39,10 @@ Public Class TreeTabPanelTests
             Assert.False(milk.Checked)
             Assert.False(root.Checked)
             Assert.True(yogurt.Checked)
+            ' 展開記号のクリックは開閉だけで、チェックは変えない
+            PS_Click(tree, New Point(milk.Bounds.Left - 28, milk.Bounds.Top + milk.Bounds.Height \ 2))
+            Assert.False(milk.IsExpanded)
+            Assert.False(milk.Checked)
         End Using
     End Sub
 
