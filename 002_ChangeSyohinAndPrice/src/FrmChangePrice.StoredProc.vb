@@ -414,13 +414,13 @@ Partial Public Class FrmChangePrice
         pSRockInfo.enmProcTypeID = clsRockInfo.ProcType.SimebiUpdate
         pSRockInfo.intClientID = -3
 
-        Dim pblnErr As Boolean = False
+        Dim pblnNowRockInfo As Boolean = False
 
         'ロック状態検索
-        pclsRock.SearchRockInfo(pSRockInfo, pblnErr)
+        pclsRock.SearchRockInfo(pSRockInfo, pblnNowRockInfo)
 
-        '返ってきた時にエラーフラグがたっていたら終了する
-        If pblnErr Then
+        'すでに自身のレコードが作成されていた場合、処理を終了
+        If pblnNowRockInfo Then
             Return True
         End If
 

@@ -98,12 +98,12 @@ Public Class clsRockInfo
 			End If
 
 			'待避中の処理種別情報を取得
-			Dim strNowRockInfo As Boolean
+			Dim blnNowRockInfo As Boolean
 			' Finding an identical lock from this PC makes SetRockInfo return False, so False
 			' means either a duplicate or an error.
-			Call SearchRockInfo(Info, strNowRockInfo)
+			Call SearchRockInfo(Info, blnNowRockInfo)
 			'すでに自身のレコードが作成されていた場合、処理を終了
-			If strNowRockInfo Then Return False
+			If blnNowRockInfo Then Return False
 
 			'追加クエリ登録処理
 			'販売所ID
