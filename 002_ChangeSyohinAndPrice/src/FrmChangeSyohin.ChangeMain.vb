@@ -457,7 +457,7 @@ During:
                 Exit Try
             End If
 
-            Dim blnFirst As Integer = 0
+            Dim intPrevStartYMD As Integer = 0
 
             ' The history rows with ActionID 3 are read newest first. The first row ends the check
             ' as a target when the input date is after its start. Each later row is skipped if it
@@ -482,13 +482,13 @@ During:
             If oleDbRd.HasRows Then
                 While oleDbRd.Read
 
-                    If blnFirst = 0 Then
+                    If intPrevStartYMD = 0 Then
                         If intInputYMD > oleDbRd.Item("DeliveryStartYMD") Then
                             IsTarget = True
                             Exit Try
                         End If
                     Else
-                        If blnFirst < oleDbRd.Item("DeliveryStartYMD") Then
+                        If intPrevStartYMD < oleDbRd.Item("DeliveryStartYMD") Then
                             Continue While
                         ElseIf intInputYMD > oleDbRd.Item("DeliveryStartYMD") Then
                             Exit While
@@ -502,7 +502,7 @@ During:
 
                     ' This holds the start day of the row just checked, for comparison with the
                     ' next row.
-                    blnFirst = oleDbRd.Item("DeliveryStartYMD")
+                    intPrevStartYMD = oleDbRd.Item("DeliveryStartYMD")
 
                 End While
 
