@@ -547,7 +547,7 @@ Public Module basDaityoPublicModule
 
 
         Catch ex As Exception
-            Err.Clear()
+            Throw
         Finally
             Call clsDB.GS_DBClose()
         End Try
