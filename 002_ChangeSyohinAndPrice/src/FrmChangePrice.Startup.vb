@@ -716,7 +716,7 @@ Partial Public Class FrmChangePrice
         End If
 
         '枝番までチェック
-        If CInt(gstrSubNoVersion) < 180000 Then
+        If Val(gstrSubNoVersion) < 180000 Then
             GS_OkOnlyExclamationMSG("このツールはシステムのバージョンが1.8.0.0以上で利用可能です。" & vbCrLf & _
                               "お手数ですが、㈱さくらヴァンまでご連絡をお願い致します。")
             blnFlg = False

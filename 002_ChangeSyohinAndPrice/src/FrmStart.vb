@@ -315,7 +315,7 @@ Public Class FrmStart
         End If
 
         '2.0.0.0以降版
-        If CInt(gstrSubNoVersion.Substring(0, 2)) < 20 Then
+        If Val(Mid(gstrSubNoVersion, 1, 2)) < 20 Then
             Mod_MSG.GS_OkOnlyExclamationMSG("このツールはシステムのバージョンが2.0.0.0以上で利用可能です。" & vbCrLf & _
                   "現在の宅配システムのバージョン[" & gstrVersion & "]" & vbCrLf & _
                   "お手数ですが、㈱サンプル商事までご連絡をお願い致します。")
@@ -513,7 +513,7 @@ Public Class FrmStart
 
         Call DB.GS_DRClose(DR)
 
-        If Integer.Parse(gstrSubNoVersion.Substring(0, 2)) >= 18 Then
+        If Val(Mid(gstrSubNoVersion, 1, 2)) >= 18 Then
             '1.8.x
             gstrVersionSeries = "1.6"
         ElseIf InStr(gstrVersionSeries, "1.7") > 0 Then

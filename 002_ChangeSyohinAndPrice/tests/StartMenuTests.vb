@@ -188,7 +188,7 @@ Public Class StartMenuTests
 
     ''' <summary>
     ''' ログインの拒否: SQL Server でユーザーID が空なら自前のメッセージで止まり、データベースの知らない
-    ''' ログイン名は接続失敗 (ODBC の理由つき) とバージョン確認のメッセージで止まる。
+    ''' ログイン名は接続失敗 (ODBC の理由つき) とバージョン確認のメッセージで止まる。詳細版の行が無くてもバージョン確認は落ちない。
     ''' </summary>
     <Fact>
     Public Sub EmptyOrUnknownLoginIsRefused()
@@ -201,6 +201,18 @@ Public Class StartMenuTests
         Assert.StartsWith("ODBC接続にて接続に失敗しました。", lstMsg(0))
         Assert.Contains("""nobody""", lstMsg(0))
         Assert.StartsWith("DBがバージョン対応前、または店舗マスタが不正です。", lstMsg.Last())
+        '詳細版 (MstSubNo = 1) の行が無くても、バージョン確認は例外を出さずに通る (系列は版数から)
+        Assert.True(GF_Login())
+        PS_Execute("DELETE FROM MstCommon WHERE HanbaitenID = ? AND MstNo = ? AND MstSubNo = ?", 1, 0, 1)
+        Try
+            gstrSubNoVersion = Nothing   '起動直後の値
+            Using frm As New FrmStart
+                Assert.True(CBool(GF_Call(frm, "PF_CheckVersion")))
+            End Using
+        Finally
+            PS_Execute("INSERT INTO MstCommon (HanbaitenID, MstNo, MstSubNo, Note, ADDDATE) VALUES (?, ?, ?, ?, ?)", 1, 0, 1, "2100", New Date(2026, 4, 1, 9, 0, 0))
+        End Try
+        Assert.True(GF_Login())
     End Sub
 
 End Class
