@@ -1383,7 +1383,7 @@ Public Module mod_Master_cmn
                     strSelect &= " AND MstNo = " & PB_CLIENT_SEARCH_COMBO_ITEM
                     strSelect &= " ORDER BY MstSubNo"
 
-                    strDisp = "Note"
+                    strDisp = "Memo"
                     strValm = "MstSubNo"
 
 
