@@ -138,7 +138,15 @@ public class PackageTests
     [Fact]
     public void CSharpWithCodeBehind_BaseEventsAndDataSourceRewritten_FieldsKept()
     {
+        // rptEvents: a copy whose InitializeReport holds only the event subscription
+        var csProject = host.Dte.HostSolution.Projects.Single(p => p.IsCSharp);
+        File.Copy(Cs("rptSales.rpx"), Cs("rptEvents.rpx"));
+        File.WriteAllText(Cs("rptEvents.cs"), System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Cs("rptSales.cs")), @"this\.LoadLayout[^}]*?(this\.FetchData)", "$1").Replace("rptSales", "rptEvents"));
+        var events = new HostItem(csProject, Cs("rptEvents.rpx"), false);
+        csProject.Items.Add(events);
+        events.Children.Add(new HostItem(csProject, Cs("rptEvents.cs"), false));
         P.Exec(package, P.xmlSchemaCmd);
+        Assert.Contains("this.FetchData += new DataDynamics.ActiveReports.ActiveReport3.FetchEventHandler(this.rptEvents_FetchData);\n\t\t }", Text(Cs("rptEvents.cs")));
         string cs = Text(Cs("rptSales.cs"));
         Assert.Contains("public class rptSales : DataDynamics.ActiveReports.ActiveReport3", cs);
         Assert.Contains("this.ds = ((System.Data.DataTable)(this.DataSource));", cs);
@@ -151,6 +159,9 @@ public class PackageTests
     [Fact]
     public void WithoutCodeBehind_TheTemplateGetsFieldsAndInitializeComponent_CSharpAndVB()
     {
+        var vbProject = host.Dte.HostSolution.Projects.Single(p => !p.IsCSharp);
+        File.Copy(Vb("rptShops.rpx"), Vb("rpt Shops.rpx"));
+        vbProject.Items.Add(new HostItem(vbProject, Vb("rpt Shops.rpx"), false));
         P.Exec(package, P.xmlSchemaCmd);
         string cs = Text(Cs("rptLabels.cs")), vb = Text(Vb("rptShops.vb"));
         Assert.Contains("namespace CsReports\n{", cs);
@@ -160,6 +171,7 @@ public class PackageTests
         Assert.Contains("#Region \"ActiveReports Designer generated code\"\n        Private Detail As DataDynamics.ActiveReports.Detail", vb);
         Assert.False(File.Exists(Vb("rptShops.resx")));
         Assert.StartsWith("Imports System\n", Text(Vb("rptShops.vb.old")));
+        Assert.Contains("    Public Class rpt_Shops\n", Text(Vb("rpt_Shops.vb")));
     }
 
     [Fact]

@@ -524,15 +524,13 @@ namespace DataDynamics.ActiveReports.Converter
 			{
 				// This scans backwards from the += to the previous ';', which marks the end of the
 				// statement before the first event. Hitting a '{' first means the event is the
-				// body's first statement, and that throws. Running past index 0 throws
-				// IndexOutOfRange.
-				if (oldCode[--currPos] == ';')
+				// body's first statement, and the text then starts after that brace. Running past
+				// index 0 throws IndexOutOfRange.
+				if (oldCode[--currPos] == ';' || oldCode[currPos] == '{')
 				{
 					start = currPos;
 					break;
 				}
-				if (oldCode[currPos] == '{')
-					throw new Exception(" reached the start of og InitializeReport");
 			} while(start == -1);
 
 			int end = oldCode.IndexOf('}', plusEqual);

@@ -432,10 +432,12 @@ namespace DataDynamics.ActiveReports.Converter
 		{
 			code = string.Empty;
 			string fileName = Path.GetFileNameWithoutExtension(rpxFileName);
+
+			fileName = fileName.Replace(' ', '_');
 			string dirName = Path.GetDirectoryName(rpxFileName);
 
-			// Unlike the C# converter, spaces in the file name are not replaced, so the class name
-			// keeps any spaces. The existing file is overwritten.
+			// As in the C# converter, spaces in the file name become '_' in the class and file
+			// name. The existing file is overwritten.
 			Stream stream = this.GetType().Module.Assembly.GetManifestResourceStream("DataDynamics.ActiveReports.Package.Resources.ActiveReport.vb");
 			if(stream == null)
 				return string.Empty;
