@@ -2028,6 +2028,8 @@ Public Module mod_Master_cmn
         Catch ex As Exception
             GF_Get_MstCD = False
         Finally
+            Call clsDB.GS_DRClose(dtrDataReader)
+            clsDB.GS_DBClose()
         End Try
 
     End Function
@@ -2213,6 +2215,9 @@ Public Module mod_Master_cmn
         Catch ex As Exception
             GF_GetMaxCD = False
             Err.Clear()
+        Finally
+            Call clsDB.GS_DRClose(dtrDataReader)
+            clsDB.GS_DBClose()
         End Try
 
     End Function
