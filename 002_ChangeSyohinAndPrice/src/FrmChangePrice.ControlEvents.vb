@@ -212,6 +212,8 @@ Partial Public Class FrmChangePrice
         Catch ex As Exception
             ' Inside the Catch, Err.Number and Err.Description describe the caught exception.
             GS_OkOnlyCriticalMSG("エラーNo:" & Err.Number & vbCrLf & "内容: " & Err.Description)
+        Finally
+            objDB.GS_DBClose()
         End Try
 
     End Function

@@ -138,10 +138,13 @@ Public Class PriceChangeTests
                 r.Cells("col_ChangePrice").Value = CInt(Replace(r.Cells("col_Price").Value, ",", "")) + 10
             Next
             Dim msgs As List(Of String) = Nothing
+            Dim intOpen As Integer = g_intOpenCount - g_intCloseCount
 
             Dim lists = PF_Previews(frm, msgs)
 
             Assert.Equal({"帳票出力が完了しました。"}, msgs)
+            '開いた接続はすべて閉じている
+            Assert.Equal(intOpen, g_intOpenCount - g_intCloseCount)
             Assert.Equal(3, lists.Count)
             '各一覧の明細：顧客CD/商品CD
             Dim clients = lists.Select(Function(l) String.Join(",", l.Select(Function(s) Regex.Match(s, "^\s*(\d{6})\s.*?\s(\d{5})\s")).Where(Function(m) m.Success).Select(Function(m) m.Groups(1).Value & "/" & m.Groups(2).Value))).ToArray()
