@@ -2566,13 +2566,13 @@ lbl_GF_FieldCheck:
         Dim x As Integer = 1
         '変数を０で除算
         Dim y As Integer = 0
-        ' VB "/" divides as Double, so 1 / 0 gives Infinity rather than an error; any error comes
-        ' from storing that result in the Integer x.
+        ' Debug.Print and its argument are compiled into a Debug build only, so the Integer
+        ' division by 0 below raises the error there and nowhere else.
         On Error GoTo ErrHandler
         '戻り値にFalseを設定(リリース動作)
         IsDebug = False
-        '除算を行い例外を発生させる（リリース動作のみ）
-        x = x / y
+        '除算を行い例外を発生させる（デバッグ動作のみ）
+        Debug.Print(x \ y)
         Exit Function
 ErrHandler:
         '戻り値にTrueを設定(デバッグ動作)
